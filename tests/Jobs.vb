@@ -55,15 +55,34 @@ Public Class Answers
 
     ''' <summary>Clicks a button of the window, found by its name or its text.</summary>
     Public Shared Function Press(button As String) As Action(Of Form)
-        Return Sub(f) f.BeginInvoke(Sub() Find(f, button).PerformClick())
+        Return Act(Sub(f) Find(f, button).PerformClick())
+    End Function
+
+    ''' <summary>Does what a user does in the window, once it has opened.</summary>
+    Public Shared Function Act(ParamArray steps() As Action(Of Form)) As Action(Of Form)
+        Return Sub(f) f.BeginInvoke(Sub()
+                                        For Each s In steps
+                                            s(f)
+                                        Next
+                                    End Sub)
+    End Function
+
+    ''' <summary>Selects the list entry at index i, or types into the first text box.</summary>
+    Public Shared Function Pick(i As Integer) As Action(Of Form)
+        Return Sub(f) Find(Of ListBox)(f).First().SelectedIndex = i
+    End Function
+
+    Public Shared Function Enter(text As String) As Action(Of Form)
+        Return Sub(f) Find(Of TextBox)(f).First().Text = text
+    End Function
+
+    Public Shared Function Click(button As String) As Action(Of Form)
+        Return Sub(f) Find(f, button).PerformClick()
     End Function
 
     ''' <summary>Types into the window's first text box, then presses OK (an input box).</summary>
     Public Shared Function Type(text As String) As Action(Of Form)
-        Return Sub(f)
-                   Find(Of TextBox)(f).First().Text = text
-                   Press("OK")(f)
-               End Sub
+        Return Act(Enter(text), Click("OK"))
     End Function
 
     Public Shared Function Find(f As Control, name As String) As Button
@@ -88,7 +107,7 @@ Public Module Plans
 
     ''' <summary>A 10000 × 8000 room with a 2000 × 2000 room inside it.</summary>
     Public ReadOnly Nested() As String = {" 0 0 10000 0", " 10000 0 10000 8000", " 10000 8000 0 8000", " 0 8000 0 0",
-        " 4000 3000 6000 3000", " 6000 3000 6000 5000", " 6000 5000 4000 5000", " 4000 5000 4000 3000"}
+        " 2000 2000 4000 2000", " 4000 2000 4000 4000", " 4000 4000 2000 4000", " 2000 4000 2000 2000"}
 
     Public Folder As String
 
@@ -105,6 +124,9 @@ Public Module Plans
         WallMake.sFilePathD3 = Empty("KaikoData.txt")
         WindowsAppJwwAxisSquare.Hairetsu.sFilePathD = Empty("AxisWall.txt")
         WindowsAppJwwAxisSquare.Hairetsu.sFilePathD2 = Empty("AxisSetting.txt")
+        WindowsAppJwwAxisSquare.Hairetsu.sFilePathL = Empty("License_L.txt")
+        WindowsAppJwwAxisSquare.Hairetsu.sFilePathF = Empty("License_F.txt")
+        WindowsAppJwwAxisSquare.Hairetsu.sFilePathI = Empty("License_I.txt")
     End Sub
 
     Private Function Empty(name As String) As String
