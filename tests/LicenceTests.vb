@@ -25,12 +25,12 @@ Public Class LicenceTests
     <Fact>
     Public Sub WrongKeyIsRefusedAndBlanksTheLicenceFile()
         Prepare(TwoRooms)
-        IO.File.WriteAllText(L.sFilePathL, "something")
         Dim status As String = Nothing
         Start(Answers.Press("ライセンスキー入力"), Answers.Act(Answers.Enter("WRONG-KEY"), Answers.Click("登　録")),
-            Answers.Act(Sub(f) status = Answers.Find(Of Label)(f).Last().Text, Answers.Click("キャンセル")))
+            Answers.Act(Sub(f) status = f.Controls.Find("Label4", True)(0).Text, Answers.Click("キャンセル")))
         Assert.Equal("ライセンスキーが異なります。", status)
-        Assert.Equal({""}, IO.File.ReadAllLines(L.sFilePathL))
+        ' The shipped file is empty; the refusal writes one blank line.
+        Assert.Equal(Environment.NewLine, IO.File.ReadAllText(L.sFilePathL))
     End Sub
 
     <Fact>

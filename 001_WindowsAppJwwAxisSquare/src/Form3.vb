@@ -10,14 +10,17 @@ Public Class Form3
         ActiveControl = TextBox1
     End Sub
 
+    Private Registered As Boolean
+
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        JdgFlg = 1
-        Me.DialogResult = DialogResult.OK
+        Registered = True
+        Me.Close()
     End Sub
 
-    ' Each showing ends here; only 登録 leaves DialogResult OK.
+    ' Each showing ends here, with 1 only when 登録 closed it.
     Private Sub Form3_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
-        If Me.DialogResult <> DialogResult.OK Then JdgFlg = 0
+        If Registered Then JdgFlg = 1 Else JdgFlg = 0
+        Registered = False
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
