@@ -11,7 +11,8 @@ Public Class Answers
     Private ReadOnly Steps As New Queue(Of Action(Of Form))
     Public ReadOnly Seen As New List(Of String)
     Private WithEvents Clock As New Timer With {.Interval = 50}
-    Private Current As Form
+    ' The windows answered that are still open.
+    Private ReadOnly Open As New HashSet(Of Form)
 
     Public Sub New(ParamArray answers() As Action(Of Form))
         For Each a In answers
@@ -27,9 +28,9 @@ Public Class Answers
 
     Private Sub Clock_Tick(sender As Object, e As EventArgs) Handles Clock.Tick
         Dim top As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
-        If top Is Nothing OrElse top Is Current Then Return
-        Current = top
-        AddHandler top.VisibleChanged, Sub(s, a) If s Is Current AndAlso Not Current.Visible Then Current = Nothing
+        If top Is Nothing OrElse Open.Contains(top) Then Return
+        Open.Add(top)
+        AddHandler top.VisibleChanged, Sub(s, a) If Not top.Visible Then Open.Remove(top)
         Dim text As FieldInfo = top.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
         Seen.Add(top.Text & If(text Is Nothing, "", "|" & CStr(text.GetValue(top))))
         If Steps.Count = 0 Then
@@ -61,9 +62,15 @@ Public Class Answers
     ''' <summary>Does what a user does in the window, once it has opened.</summary>
     Public Shared Function Act(ParamArray steps() As Action(Of Form)) As Action(Of Form)
         Return Sub(f) f.BeginInvoke(Sub()
-                                        For Each s In steps
-                                            s(f)
-                                        Next
+                                        Try
+                                            For Each s In steps
+                                                s(f)
+                                            Next
+                                        Catch e As Exception
+                                            ' BeginInvoke would keep the failure to itself.
+                                            Application.OnThreadException(e)
+                                            f.DialogResult = DialogResult.Cancel
+                                        End Try
                                     End Sub)
     End Function
 
@@ -115,10 +122,6 @@ Public Module Plans
         Folder = IO.Path.Combine(IO.Path.GetTempPath(), "jobs", Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(Folder)
         Environment.CurrentDirectory = Folder
-        IO.File.WriteAllLines("JWC_TEMP.TXT", Header.Concat(lines))
-        For Each f In GetType(WallMake).GetFields(BindingFlags.Public Or BindingFlags.Static)
-            If f.FieldType.IsArray Or f.FieldType.IsValueType Then f.SetValue(Nothing, If(f.FieldType.IsValueType, Activator.CreateInstance(f.FieldType), Nothing))
-        Next
         WallMake.sFilePathD = Empty("ePlus.txt")
         WallMake.sFilePathD2 = Empty("WallSetting.txt")
         WallMake.sFilePathD3 = Empty("KaikoData.txt")
@@ -127,6 +130,15 @@ Public Module Plans
         WindowsAppJwwAxisSquare.Hairetsu.sFilePathL = Empty("License_L.txt")
         WindowsAppJwwAxisSquare.Hairetsu.sFilePathF = Empty("License_F.txt")
         WindowsAppJwwAxisSquare.Hairetsu.sFilePathI = Empty("License_I.txt")
+        Again(lines)
+    End Sub
+
+    ''' <summary>The next run in the same folder: a new JWC_TEMP.TXT and the state of a new process.</summary>
+    Public Sub Again(ParamArray lines() As String)
+        IO.File.WriteAllLines("JWC_TEMP.TXT", Header.Concat(lines))
+        For Each f In GetType(WallMake).GetFields(BindingFlags.Public Or BindingFlags.Static)
+            If f.FieldType.IsArray Or f.FieldType.IsValueType Then f.SetValue(Nothing, If(f.FieldType.IsValueType, Activator.CreateInstance(f.FieldType), Nothing))
+        Next
     End Sub
 
     Private Function Empty(name As String) As String

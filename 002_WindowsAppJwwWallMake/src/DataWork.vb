@@ -360,8 +360,8 @@ Public Class DataWork
             '始めにePlusファイルの場合のstAxis(0)の座標を求める。
             '壁芯データの数を求める
             nLine = iEndNum(1) - 3
-            ReDim stKaiko(0).Center(nLine / 2)
-            ReDim stKaiko(0).Axis(nLine / 2)
+            ReDim stKaiko(0).Center(nLine / 2 - 1)
+            ReDim stKaiko(0).Axis(nLine / 2 - 1)
             nCenter = nLine / 2
 
             j = 0
@@ -407,8 +407,8 @@ Public Class DataWork
 
                 '壁芯データの数を求める
                 nLine = N3 - iEndNum(1)
-                ReDim stKaiko(i).Center(((nLine - 1) / 2))
-                ReDim stKaiko(i).Axis(((nLine - 1) / 2))
+                ReDim stKaiko(i).Center(((nLine - 1) / 2) - 1)
+                ReDim stKaiko(i).Axis(((nLine - 1) / 2) - 1)
                 nCenter = (nLine - 1) / 2
                 j = 0
 
@@ -453,8 +453,8 @@ Public Class DataWork
 
             '壁芯データの数を求める
             nLine = iEndNum(1) - 3
-            ReDim stKaiko(0).Center(nLine / 2)
-            ReDim stKaiko(0).Axis(nLine / 2)
+            ReDim stKaiko(0).Center(nLine / 2 - 1)
+            ReDim stKaiko(0).Axis(nLine / 2 - 1)
             nCenter = nLine / 2
 
             j = 0
@@ -497,8 +497,8 @@ Public Class DataWork
             '始めにePlusファイルの場合のstAxis(ReadNum)を求める。
             '壁芯データの数を求める
             nLine = N3 - iEndNum(ReadNum)
-            ReDim stKaiko(ReadNum).Center(((nLine - 1) / 2))
-            ReDim stKaiko(ReadNum).Axis(((nLine - 1) / 2))
+            ReDim stKaiko(ReadNum).Center(((nLine - 1) / 2) - 1)
+            ReDim stKaiko(ReadNum).Axis(((nLine - 1) / 2) - 1)
             nCenter = (nLine - 1) / 2
 
             j = 0
@@ -541,8 +541,8 @@ Public Class DataWork
                 nLine = iEndNum(i + 1) - iEndNum(i)
                 ' Each middle block spans nLine - 2 rows between its width line and the next
                 ' marker. With markers at 9 and 17, that is 6 rows: Center 11–13 and Axis 14–16.
-                ReDim stKaiko(i).Center(((nLine - 2) / 2))
-                ReDim stKaiko(i).Axis(((nLine - 2) / 2))
+                ReDim stKaiko(i).Center(((nLine - 2) / 2) - 1)
+                ReDim stKaiko(i).Axis(((nLine - 2) / 2) - 1)
                 nCenter = (nLine - 2) / 2
 
                 '      ２－１軸芯データ

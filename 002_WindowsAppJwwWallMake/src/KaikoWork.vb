@@ -340,9 +340,8 @@ Public Class KaikoWork
                         Next JX
                     End If
 
-                    ' This keeps KX + 1 entries, one more than the KX points filled in. The split
-                    ' below reads only indexes 0 to KX - 1.
-                    ReDim Preserve LineIntSec(KX)
+                    ' This keeps the KX points filled in, so no unused (0,0) entry is sorted in.
+                    ReDim Preserve LineIntSec(KX - 1)
                     ReDim LineIntSec2(KX)
                     ' RowCangePnt reorders the crossings relative to the piece start (kx2, ky2).
                     ' The split below reads them as consecutive gap pairs along the piece.
@@ -463,7 +462,7 @@ Public Class KaikoWork
                         Next JX
                     End If
 
-                    ReDim Preserve LineIntSec(KX)
+                    ReDim Preserve LineIntSec(KX - 1)
                     ReDim LineIntSec2(KX)
 
                     LineIntSec2 = NewWLineWork.RowCangePnt(LineIntSec, kx2, ky2)
