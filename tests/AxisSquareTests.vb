@@ -16,7 +16,11 @@ Public Class AxisSquareTests
         For Each b In boxes
             CType(main.Controls.Find(b, True)(0), CheckBox).Checked = True
         Next
-        Click(main.Controls.Find("Button1", True)(0))
+        Try
+            Click(main.Controls.Find("Button1", True)(0))
+        Finally
+            a.Stop()
+        End Try
         a.Done()
         Return a
     End Function

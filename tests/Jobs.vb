@@ -42,9 +42,13 @@ Public Class Answers
         End If
     End Sub
 
-    Public Sub Done()
+    Public Sub [Stop]()
         Clock.Stop()
         RemoveHandler Application.ThreadException, AddressOf Failed
+    End Sub
+
+    Public Sub Done()
+        [Stop]()
         Assert.DoesNotContain("(unanswered)", Seen)
         Assert.Empty(Steps)
     End Sub
@@ -90,6 +94,11 @@ Public Class Answers
     ''' <summary>Types into the window's first text box, then presses OK (an input box).</summary>
     Public Shared Function Type(text As String) As Action(Of Form)
         Return Act(Enter(text), Click("OK"))
+    End Function
+
+    ''' <summary>Chooses a file in an open-file dialog.</summary>
+    Public Shared Function Choose(path As String) As Action(Of Form)
+        Return Act(Sub(f) Find(Of ComboBox)(f).First(Function(c) c.Visible AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = path, Click("Open"))
     End Function
 
     Public Shared Function Find(f As Control, name As String) As Button
