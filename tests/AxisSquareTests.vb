@@ -121,4 +121,12 @@ Public Class AxisSquareTests
         Assert.True(main.IsDisposed)
         Assert.Equal(Header.Concat(TwoRooms), IO.File.ReadAllLines("JWC_TEMP.TXT"))
     End Sub
+    <Fact>
+    Public Sub AnOutlineThatAxisLinesCrossIsNoRoom()
+        ' The diagonal reaches past the plan, so the trace also finds the plan's outline; the
+        ' lines crossing it make it no room. A line that only touches a room leaves it one.
+        Prepare(TwoRooms.Concat({" -1000 -1000 9000 6000", " 4000 2500 5000 2500"}).ToArray())
+        Assert.Equal("|室面積の合計は 40.000 ㎡です。", Run("2", "3", {}, Ok).Seen.Single())
+        Assert.Equal({"ch 5410.71435546875 3600 1 0 ""4.46㎡", "ch 1839.28564453125 1100 1 0 ""4.46㎡", "ch 5550 2350 1 0 ""15.54㎡", "ch 1550 2350 1 0 ""15.54㎡", "#"}, Written())
+    End Sub
 End Class

@@ -129,8 +129,9 @@ Public Class WallMakeTests
         Assert.Equal({"lg4", "ly5", "lc6"}, w.Skip(i).Take(3))
         Assert.Equal({"lg2", "ly3", "lc1"}, w.Skip(i + 21).Take(3))
         Assert.Equal(i + 24 + 12 + 1, w.Length)
-        Assert.Equal("800 0 3200 0", String.Join(" ", w(i + 3).Split(" "c).Select(Function(v) Math.Round(CDbl(v)))))
-        Assert.Equal("0 4000 0 1000", String.Join(" ", w(i + 15).Split(" "c).Select(Function(v) Math.Round(CDbl(v)))))
+        Dim sills = Enumerable.Range(0, 6).Select(Function(k) String.Join(" ", w(i + 3 + 3 * k).Split(" "c).Select(Function(v) Math.Round(CDbl(v))))).ToList()
+        ' 60 % of each 4000 edge, and 60 % of each 5000 end wall, centred.
+        Assert.Equal({"4800 0 7200 0", "800 0 3200 0", "7200 5000 4800 5000", "3200 5000 800 5000", "0 4000 0 1000", "8000 1000 8000 4000"}, sills)
     End Sub
 
     <Fact>

@@ -207,26 +207,35 @@ Public Module Hairetsu
     Public sStartCellName As String
 
     ''' <summary>
-    ''' True when the closed ring of edges is a simple polygon: at least three edges, none shorter
-    ''' than 0.1, no edge folding back on the one before, and no two edges that are not neighbours
-    ''' touching or crossing.
+    ''' False when an axis line runs across the inside of the closed ring of edges, from one point
+    ''' of the ring to another: such an outline holds several rooms (the outline of a whole plan
+    ''' that lines reaching past it let the trace find), and each of those is traced on its own. A
+    ''' line that only touches the ring, or lies inside it without touching, leaves it a room.
     ''' </summary>
     Public Function ChckLine(Lines() As Line) As Boolean
         Dim n As Integer = UBound(Lines)
-        If n < 2 Then Return False
+        ClassLibraryThings.Calculation2D.LineBoundary(n)
         For i As Integer = 0 To n
-            Dim a As Line = Lines(i)
-            Dim b As Line = Lines((i + 1) Mod (n + 1))
-            Dim ax As Double = a.EnPoint.ptX - a.StPoint.ptX, ay As Double = a.EnPoint.ptY - a.StPoint.ptY
-            Dim bx As Double = b.EnPoint.ptX - b.StPoint.ptX, by As Double = b.EnPoint.ptY - b.StPoint.ptY
-            If Math.Sqrt(ax * ax + ay * ay) < 0.1 Then Return False
-            ' The next edge runs back along this one.
-            If Math.Abs(ax * by - ay * bx) <= 0.000000001 * Math.Sqrt((ax * ax + ay * ay) * (bx * bx + by * by)) And ax * bx + ay * by < 0 Then Return False
-            For j As Integer = i + 2 To n
-                If i = 0 And j = n Then Continue For
-                Dim c As Line = Lines(j)
-                If MyCal.JdgLineIntSec2(a.StPoint.ptX, a.StPoint.ptY, a.EnPoint.ptX, a.EnPoint.ptY, c.StPoint.ptX, c.StPoint.ptY, c.EnPoint.ptX, c.EnPoint.ptY) Or
-                    MyCal.JdgLineIncruding(a.StPoint.ptX, a.StPoint.ptY, a.EnPoint.ptX, a.EnPoint.ptY, c.StPoint.ptX, c.StPoint.ptY, c.EnPoint.ptX, c.EnPoint.ptY) Then Return False
+            MyCal.BoundX1(i) = Lines(i).StPoint.ptX
+            MyCal.BoundY1(i) = Lines(i).StPoint.ptY
+            MyCal.BoundX2(i) = Lines(i).EnPoint.ptX
+            MyCal.BoundY2(i) = Lines(i).EnPoint.ptY
+        Next
+        For Each Axis As EachLineProper In EachLine
+            Dim a As Line = Axis.ItWall
+            ' Where the axis line meets the ring, as distances along it, in order.
+            Dim Meets As New List(Of Double)
+            For Each b As Line In Lines
+                If MyCal.JdgLineIntSec2(a.StPoint.ptX, a.StPoint.ptY, a.EnPoint.ptX, a.EnPoint.ptY, b.StPoint.ptX, b.StPoint.ptY, b.EnPoint.ptX, b.EnPoint.ptY) Then
+                    Dim p() As Double = MyCal.LineIntSec(a.StPoint.ptX, a.StPoint.ptY, a.EnPoint.ptX, a.EnPoint.ptY, b.StPoint.ptX, b.StPoint.ptY, b.EnPoint.ptX, b.EnPoint.ptY)
+                    Meets.Add(Math.Sqrt((p(0) - a.StPoint.ptX) ^ 2 + (p(1) - a.StPoint.ptY) ^ 2))
+                End If
+            Next
+            Meets.Sort()
+            Dim u As ClassLibraryThings.MyVector = MyCal.AxisToUnitC(a.StPoint.ptX, a.StPoint.ptY, a.EnPoint.ptX, a.EnPoint.ptY)
+            For k As Integer = 1 To Meets.Count - 1
+                Dim m As Double = (Meets(k - 1) + Meets(k)) / 2
+                If MyCal.JdgPntInPoly3(a.StPoint.ptX + u.amtX * m, a.StPoint.ptY + u.amtY * m) Then Return False
             Next
         Next
         Return True
