@@ -156,6 +156,15 @@ Public Class WallMakeTests
     End Sub
 
     <Fact>
+    Public Sub NestedRoomsAndNamesFromTheMainWindow()
+        Prepare(Nested)
+        Run(With_("CheckBox10", "CheckBox2"), Answers.Press("一律に行う"), Answers.Press("確　　定"),
+            Answers.Act(Answers.Pick(0), Answers.Enter("納戸"), Answers.Click("室名入力"), Answers.Click("確　　定")))
+        Assert.Equal({"ch 2625 2684.99999642372 1 0 ""4.00㎡", "ch 4550 3309.99999642372 1 0 ""76.00㎡", "ch 2700 3015.00000357628 1 0 ""納戸",
+                      "ch 5000 3640.00000357628 1 0 """, "#"}, Written().Skip(Written().Length - 5))
+    End Sub
+
+    <Fact>
     Public Sub CancelClosesWithoutOutput()
         Prepare(TwoRooms)
         Run(Answers.Press("キャンセル"))
