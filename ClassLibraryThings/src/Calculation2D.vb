@@ -28,7 +28,7 @@ Public NotInheritable Class Calculation2D
         For j As Integer = 0 To BoundX1.Length - 1
             Dim x1 As Double = BoundX1(j), y1 As Double = BoundY1(j)
             Dim x2 As Double = BoundX2(j), y2 As Double = BoundY2(j)
-            If MyCalculate.PntSegDst(x, y, x1, y1, x2, y2) <= MyMath.PosTol Then Return False
+            If MyCalculate.PntSegDst(x, y, x1, y1, x2, y2) <= MyCalculate.PosTol Then Return False
             If (y1 > y) <> (y2 > y) Then
                 If x < x1 + (y - y1) * (x2 - x1) / (y2 - y1) Then inside = Not inside
             End If

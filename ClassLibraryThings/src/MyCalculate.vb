@@ -28,6 +28,11 @@ End Structure
 ''' </summary>
 Public Class MyCalculate
 
+    ' Tolerance of segment parameters and of the parallel test.
+    Friend Const ParamEps As Double = 0.000000001
+    ' Points closer than this, in drawing units, count as the same point or as on a line.
+    Friend Const PosTol As Double = 0.1
+
     Public Function RadToDeg(rad As Double) As Double
         Return rad * 180 / Math.PI
     End Function
@@ -178,7 +183,7 @@ Public Class MyCalculate
     Public Function JdgLineIntSec(x1 As Double, y1 As Double, x2 As Double, y2 As Double, x3 As Double, y3 As Double, x4 As Double, y4 As Double) As Boolean
         Dim t As Double, s As Double
         If Not Params(x1, y1, x2, y2, x3, y3, x4, y4, t, s) Then Return False
-        Return t > MyMath.ParamEps And t < 1 - MyMath.ParamEps And s > MyMath.ParamEps And s < 1 - MyMath.ParamEps
+        Return t > ParamEps And t < 1 - ParamEps And s > ParamEps And s < 1 - ParamEps
     End Function
 
     ''' <summary>
@@ -188,7 +193,7 @@ Public Class MyCalculate
     Public Function JdgLineIntSec2(x1 As Double, y1 As Double, x2 As Double, y2 As Double, x3 As Double, y3 As Double, x4 As Double, y4 As Double) As Boolean
         Dim t As Double, s As Double
         If Not Params(x1, y1, x2, y2, x3, y3, x4, y4, t, s) Then Return False
-        Return t >= -MyMath.ParamEps And t <= 1 + MyMath.ParamEps And s >= -MyMath.ParamEps And s <= 1 + MyMath.ParamEps
+        Return t >= -ParamEps And t <= 1 + ParamEps And s >= -ParamEps And s <= 1 + ParamEps
     End Function
 
     ''' <summary>
@@ -197,7 +202,7 @@ Public Class MyCalculate
     Public Function JdgLineIncruding(x1 As Double, y1 As Double, x2 As Double, y2 As Double, x3 As Double, y3 As Double, x4 As Double, y4 As Double) As Boolean
         Dim lo As Double, hi As Double, len As Double
         If Not Span(x1, y1, x2, y2, x3, y3, x4, y4, lo, hi, len) Then Return False
-        Return hi >= -MyMath.PosTol And lo <= len + MyMath.PosTol
+        Return hi >= -PosTol And lo <= len + PosTol
     End Function
 
     ''' <summary>
@@ -207,7 +212,7 @@ Public Class MyCalculate
     Public Function JdgLineHolizon(x1 As Double, y1 As Double, x2 As Double, y2 As Double, x3 As Double, y3 As Double, x4 As Double, y4 As Double) As Boolean
         Dim lo As Double, hi As Double, len As Double
         If Not Span(x1, y1, x2, y2, x3, y3, x4, y4, lo, hi, len) Then Return False
-        Return Math.Min(hi, len) - Math.Max(lo, 0) > MyMath.PosTol
+        Return Math.Min(hi, len) - Math.Max(lo, 0) > PosTol
     End Function
 
     ' t and s are where the infinite lines meet, as parameters along segment 1 and segment 2.
@@ -215,7 +220,7 @@ Public Class MyCalculate
         Dim ax As Double = x2 - x1, ay As Double = y2 - y1
         Dim bx As Double = x4 - x3, by As Double = y4 - y3
         Dim cr As Double = ax * by - ay * bx
-        If Math.Abs(cr) <= MyMath.ParamEps * Math.Sqrt((ax * ax + ay * ay) * (bx * bx + by * by)) Then Return False
+        If Math.Abs(cr) <= ParamEps * Math.Sqrt((ax * ax + ay * ay) * (bx * bx + by * by)) Then Return False
         t = ((x3 - x1) * by - (y3 - y1) * bx) / cr
         s = ((x3 - x1) * ay - (y3 - y1) * ax) / cr
         Return True
@@ -225,8 +230,8 @@ Public Class MyCalculate
     ' both ends lie within PosTol of line 1.
     Private Function Span(x1 As Double, y1 As Double, x2 As Double, y2 As Double, x3 As Double, y3 As Double, x4 As Double, y4 As Double, ByRef lo As Double, ByRef hi As Double, ByRef len As Double) As Boolean
         len = Math.Sqrt((x2 - x1) ^ 2 + (y2 - y1) ^ 2)
-        If len <= MyMath.PosTol Then Return False
-        If LineSegDst(x3, y3, x1, y1, x2, y2) > MyMath.PosTol Or LineSegDst(x4, y4, x1, y1, x2, y2) > MyMath.PosTol Then Return False
+        If len <= PosTol Then Return False
+        If LineSegDst(x3, y3, x1, y1, x2, y2) > PosTol Or LineSegDst(x4, y4, x1, y1, x2, y2) > PosTol Then Return False
         Dim p3 As Double = ((x3 - x1) * (x2 - x1) + (y3 - y1) * (y2 - y1)) / len
         Dim p4 As Double = ((x4 - x1) * (x2 - x1) + (y4 - y1) * (y2 - y1)) / len
         lo = Math.Min(p3, p4)
