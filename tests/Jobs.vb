@@ -42,6 +42,14 @@ Public Class Answers
         End If
     End Sub
 
+    ''' <summary>Shows a program's main window and answers what opens from it.</summary>
+    Public Shared Function Show(main As Form, ParamArray answers() As Action(Of Form)) As Answers
+        Dim a As New Answers(answers)
+        main.ShowDialog()
+        a.Done()
+        Return a
+    End Function
+
     Public Sub [Stop]()
         Clock.Stop()
         RemoveHandler Application.ThreadException, AddressOf Failed

@@ -7,12 +7,8 @@ Imports L = WindowsAppJwwAxisSquare.Hairetsu
 Public Class LicenceTests
 
     Private Shared Function Start(ParamArray answers() As Action(Of Form)) As Answers
-        Dim a As New Answers(answers)
-        Dim main As New WindowsAppJwwAxisSquare.Form1
-        main.ShowDialog()
         ' Form1 itself, left open, would be a window with no answer.
-        a.Done()
-        Return a
+        Return Tests.Answers.Show(New WindowsAppJwwAxisSquare.Form1, answers)
     End Function
 
     <Fact>

@@ -21,11 +21,7 @@ Public Class WallMakeTests
     End Function
 
     Public Shared Function Run(ParamArray answers() As Action(Of Form)) As Answers
-        Dim a As New Answers(answers)
-        Dim main As New WindowsAppJwwWallMake.Form1
-        main.ShowDialog()
-        a.Done()
-        Return a
+        Return Tests.Answers.Show(New WindowsAppJwwWallMake.Form1, answers)
     End Function
 
     Private Shared ReadOnly Ok As Action(Of Form) = Answers.Reply(DialogResult.OK)
