@@ -55,6 +55,17 @@ Public Class WallMakeTests
         Assert.Equal(23, w.Length)
     End Sub
 
+    <Fact>
+    Public Sub JoinedFacesOfAnLShapedPlanWriteNoZeroLengthLine()
+        Prepare(" 0 0 7000 0", " 7000 0 7000 4000", " 7000 4000 3000 4000", " 3000 4000 3000 9000", " 3000 9000 0 9000", " 0 9000 0 0", " 4500 0 4500 4000")
+        Run(With_("TextBox3=150"), Answers.Press("一律に行う"))
+        Dim w() As String = Written()
+        ' The inner face under the step is one piece; its array kept no unfilled slot at (0,0).
+        Assert.Contains("4425 3925 3000 3925", w)
+        Assert.DoesNotContain("0 0 0 0", w)
+        Assert.Equal(31, w.Length)
+    End Sub
+
     ''' <summary>A 100 wall set, then a 300 set crossing it, joined as the second run says.</summary>
     Private Shared Function ThickOverThin(join As String) As String()
         Prepare(TwoRooms.Take(3).Concat({" 8000 0 8000 5000"}).ToArray())

@@ -899,11 +899,11 @@ Public Class WLineWork
 
                 ' ww is Ceiling((u - 1) / 2), the number of point pairs after the first. For
                 ' example, u = 2 gives 1, u = 3 gives 1, u = 4 gives 2 and u = 5 gives 2. The
-                ' segment array gets ww + p + f + 1 entries: one per pair, plus one for each open
-                ' end.
+                ' segment array gets ww + 1 entries, the pieces that the branches below fill, and
+                ' one more when both ends are open.
                 ww = Math.Ceiling(((u + 3) / 2) - 2)
 
-                ReDim stWallSegs(y).ItWallLClm.b(ww + p + f)
+                ReDim stWallSegs(y).ItWallLClm.b(ww + p * f)
                 uu = UBound(LineIntSec2)
                 ' With no open end, an even point count is joined in pairs (0,1), (2,3) and so on.
                 ' An odd count becomes a single segment from the first to the last point, and only
@@ -917,6 +917,7 @@ Public Class WLineWork
                             stWallSegs(y).ItWallLClm.b(j).EnPoint.ptY = LineIntSec2(j * 2 + 1).ptY
                         Next
                     Else
+                        ReDim stWallSegs(y).ItWallLClm.b(0)
                         stWallSegs(y).ItWallLClm.b(0).StPoint.ptX = LineIntSec2(0).ptX
                         stWallSegs(y).ItWallLClm.b(0).StPoint.ptY = LineIntSec2(0).ptY
                         stWallSegs(y).ItWallLClm.b(0).EnPoint.ptX = LineIntSec2(uu).ptX
@@ -1344,7 +1345,7 @@ Public Class WLineWork
 
                 ww = Math.Ceiling(((u + 3) / 2) - 2)
 
-                ReDim stWallSegs(y).ItWallRClm.b(ww + f + p)
+                ReDim stWallSegs(y).ItWallRClm.b(ww + f * p)
                 uu = UBound(LineIntSec2)
                 If f = 0 And p = 0 Then
                     If ((uu + 1) Mod 2) = 0 Then
@@ -1355,6 +1356,7 @@ Public Class WLineWork
                             stWallSegs(y).ItWallRClm.b(j).EnPoint.ptY = LineIntSec2(j * 2 + 1).ptY
                         Next
                     Else
+                        ReDim stWallSegs(y).ItWallRClm.b(0)
                         stWallSegs(y).ItWallRClm.b(0).StPoint.ptX = LineIntSec2(0).ptX
                         stWallSegs(y).ItWallRClm.b(0).StPoint.ptY = LineIntSec2(0).ptY
                         stWallSegs(y).ItWallRClm.b(0).EnPoint.ptX = LineIntSec2(uu).ptX
