@@ -136,9 +136,15 @@ Public Class WallMakeTests
         Assert.Equal({"lg4", "ly5", "lc6"}, w.Skip(i).Take(3))
         Assert.Equal({"lg2", "ly3", "lc1"}, w.Skip(i + 21).Take(3))
         Assert.Equal(i + 24 + 12 + 1, w.Length)
-        Dim sills = Enumerable.Range(0, 6).Select(Function(k) String.Join(" ", w(i + 3 + 3 * k).Split(" "c).Select(Function(v) Math.Round(CDbl(v))))).ToList()
+        Dim sills = Function() Enumerable.Range(0, 6).Select(Function(k) String.Join(" ", w(i + 3 + 3 * k).Split(" "c).Select(Function(v) Math.Round(CDbl(v))))).ToList()
         ' 60 % of each 4000 edge, and 60 % of each 5000 end wall, centred.
-        Assert.Equal({"4800 0 7200 0", "800 0 3200 0", "7200 5000 4800 5000", "3200 5000 800 5000", "0 4000 0 1000", "8000 1000 8000 4000"}, sills)
+        Assert.Equal({"4800 0 7200 0", "800 0 3200 0", "7200 5000 4800 5000", "3200 5000 800 5000", "0 4000 0 1000", "8000 1000 8000 4000"}, sills())
+        ' 70 % of a 2500 edge; the 5000 edge after it on the same wall line gets 60 % again.
+        Prepare(" 0 0 7500 0", " 7500 0 7500 5000", " 7500 5000 0 5000", " 0 5000 0 0", " 5000 0 5000 5000")
+        Run(With_("CheckBox8", "TextBox8=500"), Answers.Press("一律に行う"))
+        w = Written()
+        i = Array.IndexOf(w, "lg4")
+        Assert.Equal({"5375 0 7125 0", "1000 0 4000 0", "7500 1000 7500 4000", "7125 5000 5375 5000", "4000 5000 1000 5000", "0 4000 0 1000"}, sills())
     End Sub
 
     <Fact>

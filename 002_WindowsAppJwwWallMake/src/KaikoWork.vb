@@ -679,6 +679,8 @@ Public Class KaikoWork
                     Lng = Math.Sqrt((kx1 - kx2) ^ 2 + (ky1 - ky2) ^ 2)
                     If Lng >= 1000 Then
                         ' For these edges the 0.7 band runs from 1500 to 4000, both ends excluded.
+                        ' Each edge starts from 0.6.
+                        nn = 0.6F
                         If Lng < 4000 And Lng > 1500 Then
                             nn = 0.7F
                         End If
