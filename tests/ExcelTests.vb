@@ -2,8 +2,7 @@ Imports H = WindowsAppJwwWallMake.Hairetsu
 
 ''' <summary>
 ''' The room table in Excel, through the stand-in in stubs/, which saves a workbook as one line a
-''' cell: sheet, row, column, value. Releasing the stand-in's objects needs real COM, so each
-''' write ends in the release's ArgumentException, after the workbook has been saved.
+''' cell: sheet, row, column, value.
 ''' </summary>
 Public Class ExcelTests
 
@@ -16,12 +15,24 @@ Public Class ExcelTests
         Prepare(TwoRooms)
         Dim book As String = IO.Path.Combine(Folder, "book.xlsx")
         IO.File.WriteAllText(book, "")
-        Dim failure = Assert.ThrowsAny(Of Exception)(
-            Sub() AxisSquareTests.Run("2", "3", {"CheckBox1"}, Answers.Reply(DialogResult.OK), Answers.Type("面積表"), Answers.Type("C5"),
-                                      Answers.Reply(DialogResult.Yes), Answers.Choose(book), Answers.Reply(DialogResult.OK)))
-        Assert.IsType(Of ArgumentException)(failure.InnerException)
+        AxisSquareTests.Run("2", "3", {"CheckBox1"}, Answers.Reply(DialogResult.OK), Answers.Type("面積表"), Answers.Type("C5"),
+                            Answers.Reply(DialogResult.Yes), Answers.Choose(book), Answers.Reply(DialogResult.OK))
         ' No names: the areas start at the start cell's column.
         Assert.Equal({"面積表 5 3 面　積（㎡）", "面積表 6 3 20", "面積表 7 3 20"}, Cells(book))
+        ' The drawing gets its area labels after the table.
+        Assert.Equal({"ch 1550 2350 1 0 ""20.00㎡", "ch 5550 2350 1 0 ""20.00㎡", "#"}, Written().Skip(Written().Length - 3))
+    End Sub
+
+    <Fact>
+    Public Sub WallMakeSavesANewWorkbookWhereTheSaveDialogSays()
+        Prepare(TwoRooms)
+        Dim book As String = IO.Path.Combine(Folder, "new.xlsx")
+        WallMakeTests.Run(WallMakeTests.With_("CheckBox10", "CheckBox1"), Answers.Press("一律に行う"), Answers.Reply(DialogResult.OK),
+                          Answers.Type("面積表"), Answers.Type("B3"), Answers.Reply(DialogResult.No), Answers.Reply(DialogResult.OK),
+                          Answers.Choose(book, "Save"))
+        ' A new workbook holds Sheet1; the table goes on the sheet added with the name asked for.
+        Assert.Equal({"面積表 3 2 面　積（㎡）", "面積表 4 2 20", "面積表 5 2 20"}, Cells(book))
+        Assert.Contains("ch 5550 2350 1 0 ""20.00㎡", Written())
     End Sub
 
     <Fact>
@@ -43,7 +54,7 @@ Public Class ExcelTests
         H.sStartCellName = "AB12"
         Dim excel As New WindowsAppJwwWallMake.ExcelWork With {.sPath = book}
         Dim a As New Answers(Answers.Reply(DialogResult.OK), Answers.Reply(DialogResult.OK))
-        Assert.Throws(Of ArgumentException)(Sub() excel.ExcelOpen())
+        excel.ExcelOpen()
         a.Done()
         ' Column AB is 28. An excluded room is written as 0; room 1 has no effective area near it.
         Assert.Equal({"面積表 1 1 見出し", "面積表 12 28 室　名", "面積表 12 29 面　積（㎡）", "面積表 12 30 有効面積（㎡）",

@@ -104,9 +104,9 @@ Public Class Answers
         Return Act(Enter(text), Click("OK"))
     End Function
 
-    ''' <summary>Chooses a file in an open-file dialog.</summary>
-    Public Shared Function Choose(path As String) As Action(Of Form)
-        Return Act(Sub(f) Find(Of ComboBox)(f).First(Function(c) c.Visible AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = path, Click("Open"))
+    ''' <summary>Chooses a file in an open-file dialog, or with button "Save" in a save-file dialog.</summary>
+    Public Shared Function Choose(path As String, Optional button As String = "Open") As Action(Of Form)
+        Return Act(Sub(f) Find(Of ComboBox)(f).First(Function(c) c.Visible AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = path, Click(button))
     End Function
 
     Public Shared Function Find(f As Control, name As String) As Button

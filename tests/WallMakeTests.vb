@@ -27,7 +27,7 @@ Public Class WallMakeTests
     Private Shared ReadOnly Ok As Action(Of Form) = Answers.Reply(DialogResult.OK)
     Private Shared ReadOnly Base() As String = {"TextBox1=2", "TextBox2=3", "TextBox3=120", "TextBox4=2", "TextBox5=3", "TextBox9=4", "TextBox10=5", "TextBox11=6", "TextBox12=7", "TextBox13=8", "TextBox14=9"}
 
-    Private Shared Function With_(ParamArray more() As String) As Action(Of Form)
+    Friend Shared Function With_(ParamArray more() As String) As Action(Of Form)
         Return Settings(Base.Concat(more).ToArray())
     End Function
 
