@@ -53,8 +53,12 @@ Public Class AxisSquareTests
         Prepare(TwoRooms)
         Dim a = Run("9", "12", {}, Ok, Ok, Ok)
         Assert.Equal({"注意|桁数は6とします。", "注意|文字種は現在の設定とします。"}, a.Seen.Take(2))
-        ' The file's own type 3 sizes the labels; six decimals.
-        Assert.Equal({"cn0", "ch 1250 2350 1 0 ""20.000000㎡", "ch 5250 2350 1 0 ""20.000000㎡", "#"}, IO.File.ReadAllLines("JWC_TEMP.TXT").Skip(9))
+        ' The file's own type 3 is kept and sizes the labels; six decimals.
+        Assert.Equal({"cn3", "ch 1250 2350 1 0 ""20.000000㎡", "ch 5250 2350 1 0 ""20.000000㎡", "#"}, IO.File.ReadAllLines("JWC_TEMP.TXT").Skip(9))
+        ' Decimals that are not a number count as 0.
+        Prepare(TwoRooms)
+        Run("abc", "3", {}, Ok)
+        Assert.Equal({"ch 1775 2350 1 0 ""20㎡", "ch 5775 2350 1 0 ""20㎡", "#"}, Written())
     End Sub
 
     <Fact>

@@ -67,11 +67,11 @@ Public Class WallMakeTests
     End Sub
 
     ''' <summary>A 100 wall set, then a 300 set crossing it, joined as the second run says.</summary>
-    Private Shared Function ThickOverThin(join As String) As String()
+    Private Shared Function ThickOverThin(join As String, ParamArray more() As String) As String()
         Prepare(TwoRooms.Take(3).Concat({" 8000 0 8000 5000"}).ToArray())
         Run(With_("TextBox3=100"), Answers.Press("一律に行う"))
         Again(" 4000 -1000 4000 6000", " -1000 2500 9000 2500")
-        Run(With_("TextBox3=300"), Answers.Press(join))
+        Run(With_({"TextBox3=300"}.Concat(more).ToArray()), Answers.Press(join))
         Return Written()
     End Function
 
@@ -98,6 +98,34 @@ Public Class WallMakeTests
     End Sub
 
     <Fact>
+    Public Sub AnEmptiedOpeningFileIsRebuiltInStepWithTheWallSets()
+        Prepare(TwoRooms)
+        Run(With_(), Answers.Press("一律に行う"))
+        IO.File.WriteAllText(WallMake.sFilePathD3, "")
+        Again(" 6000 0 6000 5000", " 2000 0 2000 5000")
+        Run(With_("TextBox3=200"), Answers.Press("一律に行う"))
+        Assert.Equal({"1", "#1", "120", "#2", "200"}, IO.File.ReadAllLines(WallMake.sFilePathD3))
+    End Sub
+
+    <Fact>
+    Public Sub ElevenSavedWallSetsAreReadBack()
+        ' Eleven sets, as eleven runs leave them: the walls, then one wall a set; no openings.
+        Prepare(TwoRooms)
+        Dim walls As New List(Of String)({"10", "#1", "120"}), openings As New List(Of String)({"10", "#1", "120"})
+        walls.AddRange(TwoRooms)
+        For k As Integer = 2 To 11
+            walls.AddRange({"#" & k, "120", " " & (4000 + 300 * k) & " 0 " & (4000 + 300 * k) & " 5000"})
+            openings.AddRange({"#" & k, "120"})
+        Next
+        IO.File.WriteAllLines(WallMake.sFilePathD, walls)
+        IO.File.WriteAllLines(WallMake.sFilePathD3, openings)
+        Again(" 2000 0 2000 5000", " 0 2500 4000 2500")
+        Run(With_(), Answers.Press("一律に行う"))
+        Assert.Equal(walls.Skip(1).Concat({"#12", "120", " 2000 0 2000 5000", " 0 2500 4000 2500"}), IO.File.ReadAllLines(WallMake.sFilePathD).Skip(1))
+        Assert.Equal({"11", "#12", "120"}, IO.File.ReadAllLines(WallMake.sFilePathD3).Where(Function(l, i) i = 0 Or i > 22))
+    End Sub
+
+    <Fact>
     Public Sub ARepeatedWallSetIsWarned()
         Prepare(TwoRooms)
         Run(With_(), Answers.Press("一律に行う"))
@@ -105,6 +133,35 @@ Public Class WallMakeTests
         Dim a = Run(With_(), Ok, Answers.Press("一律に行う"))
         Assert.Equal("注意|重複したデータ（以前のデータ）があります。再度試して下さい。", a.Seen(1))
         Assert.Equal("1", IO.File.ReadAllLines(WallMake.sFilePathD)(0))
+    End Sub
+
+    <Fact>
+    Public Sub ASetWhoseLinesAreAllOpeningsIsSavedWithNoWalls()
+        Prepare(TwoRooms)
+        Run(With_(), Answers.Press("一律に行う"))
+        ' The two short lines cross each other, so both are openings: the duplicate check has no
+        ' wall of the new set to compare.
+        Again(" 6000 4700 6000 5300", " 5800 5100 6200 5100")
+        Dim a = Run(With_("CheckBox5", "TextBox6=800"), Answers.Press("一律に行う"))
+        Assert.Equal({"壁作成設定", "包絡確認"}, a.Seen)
+        Assert.Equal({"1", "#1", "120"}.Concat(TwoRooms).Concat({"#2", "120"}), IO.File.ReadAllLines(WallMake.sFilePathD))
+    End Sub
+
+    <Fact>
+    Public Sub DummyNumZeroDropsTheLoadedOpeningsAndKeepsTheSlots()
+        Prepare(TwoRooms.Concat({" 2000 -300 2000 300"}).ToArray())
+        Run(With_("CheckBox5", "TextBox6=800"), Answers.Press("一律に行う"))
+        Again(" 6000 0 6000 5000", " 5700 2500 6300 2500")
+        Dim n As Integer
+        Call New WindowsAppJwwWallMake.TextWork(False).TextIn(n)
+        WallMake.KaikoFlag = True
+        Dim data As New WindowsAppJwwWallMake.DataWork With {.DummyNum = 0, .KaikMode = 0}
+        data.DataIn()
+        data.DataIn2()
+        data.GetAxis()
+        Assert.Equal(1, UBound(WallMake.stKaiko))
+        Assert.Null(WallMake.stKaiko(0).Center)
+        Assert.Equal(6000, WallMake.stKaiko(1).Axis(0).ptX)
     End Sub
 
     <Fact>
@@ -124,6 +181,16 @@ Public Class WallMakeTests
         w = Written()
         Assert.Equal({"lg4", "ly5", "lc6", "1600 0 2400 0", "6000 2900 6000 2100", "600 2500 1400 2500", "#"}, w.Skip(w.Length - 7))
         Assert.Empty(w.Where(Function(l) l.StartsWith("0 0 ") Or l.EndsWith(" 0 0")))
+    End Sub
+
+    <Fact>
+    Public Sub AnOpeningSnapsOnlyToAnAxisSegmentItCrosses()
+        ' The marker crosses the axis at the T joint, where two segments meet and neither is
+        ' crossed: it stays where it was drawn.
+        Prepare(TwoRooms.Concat({" 3800 -300 4200 300"}).ToArray())
+        Run(With_("CheckBox5", "TextBox6=800", "CheckBox6", "TextBox8=500"), Answers.Press("一律に行う"))
+        Dim w() As String = Written()
+        Assert.Equal({"lg4", "ly5", "lc6", "3667.17988226486 221.880078490091 4332.82011773514 -221.880078490091", "3800 -300 4200 300", "#"}, w.Skip(w.Length - 6))
     End Sub
 
     <Fact>
@@ -166,6 +233,9 @@ Public Class WallMakeTests
         ' (4000 - 120) × (5000 - 120) = 18.93 ㎡, under each room's area.
         Assert.Equal({"ch 1550 2350 1 0 ""20.00㎡", "ch 5550 2350 1 0 ""20.00㎡", "ch 1400 2019.99999284744 1 0 ""(18.93㎡)", "ch 5400 2019.99999284744 1 0 ""(18.93㎡)", "#"},
                      Written().Skip(Written().Length - 5))
+        ' Faces that stop at a thicker set leave open ends: a trace from one is no room.
+        ThickOverThin("壁セットごとに行う", "CheckBox11")
+        Assert.DoesNotContain(WallMake.stYukou, Function(y) y.Square = 0)
     End Sub
 
     <Fact>
@@ -188,10 +258,11 @@ Public Class WallMakeTests
     <Fact>
     Public Sub TheMainWindowOpensWithTheSavedSettings()
         Prepare(" 0 0 1000 0")
-        Run(With_("CheckBox9", "TextBox6=800"))
+        ' Decimals that are not a number are saved as 0.
+        Run(With_("CheckBox9", "TextBox6=800", "TextBox1=abc"))
         Dim shown As String = Nothing
-        Run(Answers.Act(Sub(f) shown = f.Controls.Find("TextBox3", True)(0).Text & " " & f.Controls.Find("TextBox6", True)(0).Text & " " &
-                            CType(f.Controls.Find("CheckBox9", True)(0), CheckBox).Checked, Answers.Click("キャンセル")))
-        Assert.Equal("120 800 True", shown)
+        Run(Answers.Act(Sub(f) shown = f.Controls.Find("TextBox1", True)(0).Text & " " & f.Controls.Find("TextBox3", True)(0).Text & " " &
+                            f.Controls.Find("TextBox6", True)(0).Text & " " & CType(f.Controls.Find("CheckBox9", True)(0), CheckBox).Checked, Answers.Click("キャンセル")))
+        Assert.Equal("0 120 800 True", shown)
     End Sub
 End Class

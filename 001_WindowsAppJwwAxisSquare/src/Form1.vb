@@ -166,15 +166,16 @@ RETRY2:                     MyForm3.Label4.Text = "ライセンスキーが異�
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        ' An empty box means 0 decimals, and anything over 6 is clamped to 6.
+        ' An empty box, or text that is not a number, means 0 decimals, and anything over 6 is
+        ' clamped to 6.
         If TextBox1.Text = "" Then
             Hairetsu.iDecimal = 0
         Else
-            If CInt(TextBox1.Text) > 6 Then
+            If Val(TextBox1.Text) > 6 Then
                 MessageBox.Show("桁数は6とします。", "注意")
                 Hairetsu.iDecimal = 6
             Else
-                Hairetsu.iDecimal = CInt(TextBox1.Text)
+                Hairetsu.iDecimal = Val(TextBox1.Text)
             End If
         End If
 

@@ -36,8 +36,7 @@ Public Class DataWork
     Sub DataIn()
 
         Dim i, j, k, n, us, iLen, iRow, iLine, iSum As Integer
-        ' Holds at most ten marker line indices; an eleventh '#' line raises an index error in the
-        ' scan below.
+        ' Sized to the file's line count before the scan below, so any number of markers fits.
         Dim iEndNum(9) As Double
         Dim sLine As String
         Dim ptPos(3) As Double
@@ -64,6 +63,7 @@ Public Class DataWork
 
         us = 0
         n = UBound(sArrayD)
+        ReDim iEndNum(n)
         For i = 0 To n
             sLine = sArrayD(i)
             ' Option Compare Text is set for the file, so this comparison is forced to binary;
@@ -292,13 +292,24 @@ Public Class DataWork
 
         N3 = UBound(sArrayD3)
         If N3 < 2 Then
-            ' On a short file, stKaiko keeps one empty slot and ReadNum stays as DataIn set it.
-            ReDim stKaiko(0)
+            ' A short file holds no openings. stKaiko gets one empty slot a wall set and one for the
+            ' new set, and sArrayD3 an empty block a wall set, so DataOut2 keeps the two files in
+            ' step. ReadNum stays as DataIn set it.
+            ReDim stKaiko(ReadNum + 1)
+            If ReadNum >= 0 Then
+                ReDim sArrayD3(2 * ReadNum + 2)
+                sArrayD3(0) = ReadNum
+                For i = 0 To ReadNum
+                    sArrayD3(2 * i + 1) = "#" & i + 1
+                    sArrayD3(2 * i + 2) = stAxis(i).WallWide
+                Next
+            End If
             Exit Sub
         End If
 
         us = 0
         N3 = UBound(sArrayD3)
+        ReDim iEndNum(N3)
         For i = 0 To N3
             sLine = sArrayD3(i)
             If StrComp(Left(sLine, 1), "#", CompareMethod.Binary) = 0 Then
@@ -721,9 +732,11 @@ Public Class DataWork
         n = UBound(stAxis)
         If n > 0 Then
             For i = 0 To n - 1
-                ' The spare slot at ReadNum + 1 has no walls until GetAxis fills it. The check
-                ' stops at the first block without walls, so pairs after it are not compared.
+                ' The spare slot at ReadNum + 1 has no walls until GetAxis fills it, and a set
+                ' whose lines all became openings has none. The check stops at the first block
+                ' without walls, so pairs after it are not compared.
                 If stAxis(i).ItWall Is Nothing OrElse stAxis(i + 1).ItWall Is Nothing Then Exit Sub
+                If stAxis(i).ItWall.Length = 0 OrElse stAxis(i + 1).ItWall.Length = 0 Then Exit Sub
                 ptXS1 = stAxis(i).ItWall(0).StPoint.ptX
                 ptYS1 = stAxis(i).ItWall(0).StPoint.ptY
                 ptXE1 = stAxis(i).ItWall(0).EnPoint.ptX
@@ -740,6 +753,7 @@ Public Class DataWork
             Next i
             i = n
             If stAxis(i - 1).ItWall Is Nothing OrElse stAxis(i).ItWall Is Nothing Then Exit Sub
+            If stAxis(i - 1).ItWall.Length = 0 OrElse stAxis(i).ItWall.Length = 0 Then Exit Sub
             ptXS1 = stAxis(i - 1).ItWall(0).StPoint.ptX
             ptYS1 = stAxis(i - 1).ItWall(0).StPoint.ptY
             ptXE1 = stAxis(i - 1).ItWall(0).EnPoint.ptX
@@ -784,9 +798,9 @@ Public Class DataWork
         Dim dpt(3) As Double
 
         iSum = UBound(iLine)
-        ' DummyNum 0 drops every loaded opening block before the new one is built.
+        ' DummyNum 0 drops every loaded opening block before the new one is built; the slots stay.
         If DummyNum = 0 Then
-            ReDim stKaiko(0)
+            ReDim stKaiko(ReadNum + 1)
         End If
         ' Upper bounds are sized from all input lines. The loops fill fewer, and the arrays are
         ' cut to m and us at the end.

@@ -95,57 +95,160 @@ Public Class ExcelWork
 
             '''EXCELファイルを開く
             oXLApp = New Microsoft.Office.Interop.Excel.Application
-            oXLApp.DisplayAlerts = True
-            oXLBooks = oXLApp.Workbooks
-            oXLBook = oXLBooks.Open(sPath,
-                     Type.Missing,
-                     Type.Missing,
-                     Type.Missing,
-                     Type.Missing,
-                     Type.Missing,
-                     Type.Missing,
-                     Type.Missing,
-                     Type.Missing,
-                     Type.Missing,
-                     Type.Missing,
-                     Type.Missing,
-                     Type.Missing,
-                     Type.Missing,
-                     Type.Missing)
+            Try
+                oXLApp.DisplayAlerts = True
+                oXLBooks = oXLApp.Workbooks
+                oXLBook = oXLBooks.Open(sPath,
+                         Type.Missing,
+                         Type.Missing,
+                         Type.Missing,
+                         Type.Missing,
+                         Type.Missing,
+                         Type.Missing,
+                         Type.Missing,
+                         Type.Missing,
+                         Type.Missing,
+                         Type.Missing,
+                         Type.Missing,
+                         Type.Missing,
+                         Type.Missing,
+                         Type.Missing)
 
-            '開いたファイル内の全シートを取得
-            oXLSheets = oXLBook.Sheets
-            ' From here on, nExistSheet only records whether the named sheet was found. Below, it
-            ' decides whether a sheet is added and whether oXLSheet is released.
-            nExistSheet = 0
+                '開いたファイル内の全シートを取得
+                oXLSheets = oXLBook.Sheets
+                ' From here on, nExistSheet only records whether the named sheet was found. Below, it
+                ' decides whether a sheet is added and whether oXLSheet is released.
+                nExistSheet = 0
 
-            '存在するすべてのシートの数だけ繰り返し
-            For Each oXLSheet_ In oXLSheets
-                '開いたシートの名前を取得
-                '名前が指定した名称と一致するシートがあるとき
-                If oXLSheet_.Name = Hairetsu.sSheetName Then
-                    '対象シートのセルを取得
-                    oXLRange = CType(oXLSheets(Hairetsu.sSheetName), Microsoft.Office.Interop.Excel.Worksheet).Cells
-                    nExistSheet = 1
+                '存在するすべてのシートの数だけ繰り返し
+                For Each oXLSheet_ In oXLSheets
+                    '開いたシートの名前を取得
+                    '名前が指定した名称と一致するシートがあるとき
+                    If oXLSheet_.Name = Hairetsu.sSheetName Then
+                        '対象シートのセルを取得
+                        oXLRange = CType(oXLSheets(Hairetsu.sSheetName), Microsoft.Office.Interop.Excel.Worksheet).Cells
+                        nExistSheet = 1
+
+                        With oXLRange
+
+                            ' nKyoyou is the offset of the area column. It is 0 when there are no room
+                            ' names and 1 when the name column comes first. The effective area always
+                            ' sits one column after the area.
+                            nKyoyou = 0
+
+                            If Hairetsu.stSitsu Is Nothing = False Then
+                                ' Rows run from nBangoY (the header row) to nBangoY + nSitsu, one row
+                                ' per room. stSitsuName is read with the same index, so it must hold
+                                ' at least nSitsu entries.
+                                nSitsu = UBound(Hairetsu.stSitsu) + 1
+                                If Hairetsu.stSitsuName Is Nothing = True Then
+                                    .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX)).HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlLeft
+                                    .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX)).IndentLevel = 1
+                                    ' Cells with a single index counts along row 1, so
+                                    ' .Cells(nAlphabetX) lies in column nAlphabetX. The range
+                                    ' therefore spans the columns starting at the start column.
+                                    .Range(.Cells.Columns(nAlphabetX), .Cells(nAlphabetX).Columns(1)).EntireColumn.ColumnWidth = 15
+
+                                Else
+                                    .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX + 1)).HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlLeft
+                                    .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX + 1)).IndentLevel = 1
+                                    .Range(.Cells.Columns(nAlphabetX), .Cells(nAlphabetX + 1).Columns(1)).EntireColumn.ColumnWidth = 15
+                                    .Cells(nBangoY, nAlphabetX) = "室　名"
+
+                                    For nLoop = 0 To nSitsu - 1
+                                        .Cells(nBangoY + nLoop + 1, nAlphabetX) = Hairetsu.stSitsuName(nLoop).Name
+                                    Next
+
+                                    nKyoyou = 1
+
+                                End If
+
+                                .Cells(nBangoY, nAlphabetX + nKyoyou) = "面　積（㎡）"
+
+                                For nLoop = 0 To nSitsu - 1
+                                    ' A negative area is written as 0 rather than as a negative
+                                    ' number.
+                                    If Hairetsu.stSitsu(nLoop).Square < 0 Then
+                                        .Cells(nBangoY + nLoop + 1, nAlphabetX + nKyoyou) = 0
+                                    Else
+                                        ' The header says ㎡, so 1,000,000 units of Square make one
+                                        ' unit in the cell. For example, 12,500,000 is written as
+                                        ' 12.5.
+                                        .Cells(nBangoY + nLoop + 1, nAlphabetX + nKyoyou) = Hairetsu.stSitsu(nLoop).Square / 1000000
+                                    End If
+                                Next
+
+                                ' Effective areas are written only when stYukou exists, and the
+                                ' formatted block then widens to three columns.
+                                If Hairetsu.stYukou Is Nothing = False Then
+
+                                    .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX + 2)).HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlLeft
+                                    .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX + 2)).IndentLevel = 1
+                                    .Range(.Cells.Columns(nAlphabetX), .Cells(nAlphabetX + 2).Columns(1)).EntireColumn.ColumnWidth = 15
+                                    .Cells(nBangoY, nAlphabetX + nKyoyou + 1) = "有効面積（㎡）"
+                                    .Cells(nBangoY, nAlphabetX + nKyoyou + 1).IndentLevel = 1
+
+                                    For nLoop = 0 To nSitsu - 1
+
+                                        nLoop2 = 0
+
+                                        For nIntY = 0 To UBound(Hairetsu.stYukou)
+                                            ' A room is paired with an effective-area entry when the
+                                            ' two focus points differ by less than 500 on X and on Y
+                                            ' separately. This is a square window, not a distance, and
+                                            ' the first entry that fits wins.
+                                            If Math.Abs((Hairetsu.stSitsu(nLoop).FocusPnt.ptX - Hairetsu.stYukou(nIntY).FocusPnt.ptX)) < 500 And
+                                          Math.Abs((Hairetsu.stSitsu(nLoop).FocusPnt.ptY - Hairetsu.stYukou(nIntY).FocusPnt.ptY)) < 500 Then
+
+                                                .Cells(nBangoY + nLoop + 1, nAlphabetX + nKyoyou + 1) = Hairetsu.stYukou(nIntY).Square / 1000000
+                                                nLoop2 = 1
+                                                Exit For
+
+                                            End If
+                                        Next
+
+                                        ' A room with no match leaves its cell empty and shows one
+                                        ' message for that room. Several unmatched rooms therefore
+                                        ' give several dialogs.
+                                        If nLoop2 = 0 Then
+                                            MessageBox.Show("一部の不整形な室は有効面積をExcelに書き出せません。" + vbCrLf _
+                                                            + "（図面への書き出しは完了しています。）", "注意")
+                                        End If
+
+                                    Next
+                                End If
+
+                            End If
+
+                        End With
+
+                        MessageBox.Show("書き出しが完了しました。", "確認")
+                        ' The workbook is saved in place at sPath as soon as the named sheet has been
+                        ' filled.
+                        oXLBook.Save()
+
+                    End If
+
+                Next
+
+                '・対象シートが存在しない場合
+                If nExistSheet = 0 Then
+
+                    ' Sheets.Add inserts the new sheet before the active sheet. Excel must accept the
+                    ' name, or the assignment below fails.
+                    oXLSheet = oXLSheets.Add()
+                    oXLSheet.Name = Hairetsu.sSheetName
+                    oXLRange = oXLSheet.Cells
 
                     With oXLRange
 
-                        ' nKyoyou is the offset of the area column. It is 0 when there are no room
-                        ' names and 1 when the name column comes first. The effective area always
-                        ' sits one column after the area.
                         nKyoyou = 0
 
                         If Hairetsu.stSitsu Is Nothing = False Then
-                            ' Rows run from nBangoY (the header row) to nBangoY + nSitsu, one row
-                            ' per room. stSitsuName is read with the same index, so it must hold
-                            ' at least nSitsu entries.
                             nSitsu = UBound(Hairetsu.stSitsu) + 1
                             If Hairetsu.stSitsuName Is Nothing = True Then
                                 .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX)).HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlLeft
                                 .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX)).IndentLevel = 1
-                                ' Cells with a single index counts along row 1, so
-                                ' .Cells(nAlphabetX) lies in column nAlphabetX. The range
-                                ' therefore spans the columns starting at the start column.
                                 .Range(.Cells.Columns(nAlphabetX), .Cells(nAlphabetX).Columns(1)).EntireColumn.ColumnWidth = 15
 
                             Else
@@ -165,20 +268,13 @@ Public Class ExcelWork
                             .Cells(nBangoY, nAlphabetX + nKyoyou) = "面　積（㎡）"
 
                             For nLoop = 0 To nSitsu - 1
-                                ' A negative area is written as 0 rather than as a negative
-                                ' number.
                                 If Hairetsu.stSitsu(nLoop).Square < 0 Then
                                     .Cells(nBangoY + nLoop + 1, nAlphabetX + nKyoyou) = 0
                                 Else
-                                    ' The header says ㎡, so 1,000,000 units of Square make one
-                                    ' unit in the cell. For example, 12,500,000 is written as
-                                    ' 12.5.
                                     .Cells(nBangoY + nLoop + 1, nAlphabetX + nKyoyou) = Hairetsu.stSitsu(nLoop).Square / 1000000
                                 End If
                             Next
 
-                            ' Effective areas are written only when stYukou exists, and the
-                            ' formatted block then widens to three columns.
                             If Hairetsu.stYukou Is Nothing = False Then
 
                                 .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX + 2)).HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlLeft
@@ -192,12 +288,8 @@ Public Class ExcelWork
                                     nLoop2 = 0
 
                                     For nIntY = 0 To UBound(Hairetsu.stYukou)
-                                        ' A room is paired with an effective-area entry when the
-                                        ' two focus points differ by less than 500 on X and on Y
-                                        ' separately. This is a square window, not a distance, and
-                                        ' the first entry that fits wins.
                                         If Math.Abs((Hairetsu.stSitsu(nLoop).FocusPnt.ptX - Hairetsu.stYukou(nIntY).FocusPnt.ptX)) < 500 And
-                                      Math.Abs((Hairetsu.stSitsu(nLoop).FocusPnt.ptY - Hairetsu.stYukou(nIntY).FocusPnt.ptY)) < 500 Then
+                                              Math.Abs((Hairetsu.stSitsu(nLoop).FocusPnt.ptY - Hairetsu.stYukou(nIntY).FocusPnt.ptY)) < 500 Then
 
                                             .Cells(nBangoY + nLoop + 1, nAlphabetX + nKyoyou + 1) = Hairetsu.stYukou(nIntY).Square / 1000000
                                             nLoop2 = 1
@@ -206,9 +298,6 @@ Public Class ExcelWork
                                         End If
                                     Next
 
-                                    ' A room with no match leaves its cell empty and shows one
-                                    ' message for that room. Several unmatched rooms therefore
-                                    ' give several dialogs.
                                     If nLoop2 = 0 Then
                                         MessageBox.Show("一部の不整形な室は有効面積をExcelに書き出せません。" + vbCrLf _
                                                         + "（図面への書き出しは完了しています。）", "注意")
@@ -222,113 +311,32 @@ Public Class ExcelWork
                     End With
 
                     MessageBox.Show("書き出しが完了しました。", "確認")
-                    ' The workbook is saved in place at sPath as soon as the named sheet has been
-                    ' filled.
                     oXLBook.Save()
 
                 End If
 
-            Next
+                'COMオブジェクトを開放する<oXLRangeセル1>
+                Marshal.ReleaseComObject(oXLRange)
 
-            '・対象シートが存在しない場合
-            If nExistSheet = 0 Then
+                'COMオブジェクトを開放する<oXLSheetシート1>
+                If nExistSheet = 0 Then
+                    ' oXLSheet is assigned only when a sheet was added, so it is released only on that
+                    ' path.
+                    Marshal.ReleaseComObject(oXLSheet)
 
-                ' Sheets.Add inserts the new sheet before the active sheet. Excel must accept the
-                ' name, or the assignment below fails.
-                oXLSheet = oXLSheets.Add()
-                oXLSheet.Name = Hairetsu.sSheetName
-                oXLRange = oXLSheet.Cells
-
-                With oXLRange
-
-                    nKyoyou = 0
-
-                    If Hairetsu.stSitsu Is Nothing = False Then
-                        nSitsu = UBound(Hairetsu.stSitsu) + 1
-                        If Hairetsu.stSitsuName Is Nothing = True Then
-                            .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX)).HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlLeft
-                            .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX)).IndentLevel = 1
-                            .Range(.Cells.Columns(nAlphabetX), .Cells(nAlphabetX).Columns(1)).EntireColumn.ColumnWidth = 15
-
-                        Else
-                            .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX + 1)).HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlLeft
-                            .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX + 1)).IndentLevel = 1
-                            .Range(.Cells.Columns(nAlphabetX), .Cells(nAlphabetX + 1).Columns(1)).EntireColumn.ColumnWidth = 15
-                            .Cells(nBangoY, nAlphabetX) = "室　名"
-
-                            For nLoop = 0 To nSitsu - 1
-                                .Cells(nBangoY + nLoop + 1, nAlphabetX) = Hairetsu.stSitsuName(nLoop).Name
-                            Next
-
-                            nKyoyou = 1
-
-                        End If
-
-                        .Cells(nBangoY, nAlphabetX + nKyoyou) = "面　積（㎡）"
-
-                        For nLoop = 0 To nSitsu - 1
-                            If Hairetsu.stSitsu(nLoop).Square < 0 Then
-                                .Cells(nBangoY + nLoop + 1, nAlphabetX + nKyoyou) = 0
-                            Else
-                                .Cells(nBangoY + nLoop + 1, nAlphabetX + nKyoyou) = Hairetsu.stSitsu(nLoop).Square / 1000000
-                            End If
-                        Next
-
-                        If Hairetsu.stYukou Is Nothing = False Then
-
-                            .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX + 2)).HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlLeft
-                            .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX + 2)).IndentLevel = 1
-                            .Range(.Cells.Columns(nAlphabetX), .Cells(nAlphabetX + 2).Columns(1)).EntireColumn.ColumnWidth = 15
-                            .Cells(nBangoY, nAlphabetX + nKyoyou + 1) = "有効面積（㎡）"
-                            .Cells(nBangoY, nAlphabetX + nKyoyou + 1).IndentLevel = 1
-
-                            For nLoop = 0 To nSitsu - 1
-
-                                nLoop2 = 0
-
-                                For nIntY = 0 To UBound(Hairetsu.stYukou)
-                                    If Math.Abs((Hairetsu.stSitsu(nLoop).FocusPnt.ptX - Hairetsu.stYukou(nIntY).FocusPnt.ptX)) < 500 And
-                                          Math.Abs((Hairetsu.stSitsu(nLoop).FocusPnt.ptY - Hairetsu.stYukou(nIntY).FocusPnt.ptY)) < 500 Then
-
-                                        .Cells(nBangoY + nLoop + 1, nAlphabetX + nKyoyou + 1) = Hairetsu.stYukou(nIntY).Square / 1000000
-                                        nLoop2 = 1
-                                        Exit For
-
-                                    End If
-                                Next
-
-                                If nLoop2 = 0 Then
-                                    MessageBox.Show("一部の不整形な室は有効面積をExcelに書き出せません。" + vbCrLf _
-                                                    + "（図面への書き出しは完了しています。）", "注意")
-                                End If
-
-                            Next
-                        End If
-
-                    End If
-
-                End With
-
-                MessageBox.Show("書き出しが完了しました。", "確認")
-                oXLBook.Save()
-
-            End If
-
-            'COMオブジェクトを開放する<oXLRangeセル1>
-            Marshal.ReleaseComObject(oXLRange)
-
-            'COMオブジェクトを開放する<oXLSheetシート1>
-            If nExistSheet = 0 Then
-                ' oXLSheet is assigned only when a sheet was added, so it is released only on that
-                ' path.
-                Marshal.ReleaseComObject(oXLSheet)
-
-                'COMオブジェクトを開放する<oXLSheets全シート>
-                Marshal.ReleaseComObject(oXLSheets)
-            Else
-                'COMオブジェクトを開放する<oXLSheets全シート>
-                Marshal.ReleaseComObject(oXLSheets)
-            End If
+                    'COMオブジェクトを開放する<oXLSheets全シート>
+                    Marshal.ReleaseComObject(oXLSheets)
+                Else
+                    'COMオブジェクトを開放する<oXLSheets全シート>
+                    Marshal.ReleaseComObject(oXLSheets)
+                End If
+            Catch
+                ' A failing Excel call still closes the book unsaved and quits Excel, so no hidden
+                ' Excel process is left running; the error then goes on.
+                If oXLBook IsNot Nothing Then oXLBook.Close(False)
+                oXLApp.Quit()
+                Throw
+            End Try
 
             'ブックを閉じる
             oXLBook.Close(False)
@@ -417,29 +425,118 @@ Public Class ExcelWork
 
             '''EXCELファイルを開く
             oXLApp = New Microsoft.Office.Interop.Excel.Application
-            oXLApp.DisplayAlerts = True
-            oXLBooks = oXLApp.Workbooks
-            ' A fresh workbook holds only Excel's default sheets. The loop below therefore fills
-            ' an existing sheet only when the sheet name equals one of those default names;
-            ' otherwise a sheet is added.
-            oXLBook = oXLBooks.Add()
+            Try
+                oXLApp.DisplayAlerts = True
+                oXLBooks = oXLApp.Workbooks
+                ' A fresh workbook holds only Excel's default sheets. The loop below therefore fills
+                ' an existing sheet only when the sheet name equals one of those default names;
+                ' otherwise a sheet is added.
+                oXLBook = oXLBooks.Add()
 
-            oXLSheets = oXLBook.Sheets
-            nExistSheet = 0
+                oXLSheets = oXLBook.Sheets
+                nExistSheet = 0
 
-            '開いたファイル内の全シートを取得
-            For Each oXLSheet_ As Microsoft.Office.Interop.Excel.Worksheet In oXLSheets
+                '開いたファイル内の全シートを取得
+                For Each oXLSheet_ As Microsoft.Office.Interop.Excel.Worksheet In oXLSheets
 
-                '開いたシートの名前を取得
-                '名前が指定した名称と一致するシートがあるとき
-                If oXLSheet_.Name = Hairetsu.sSheetName Then
-                    '対象シートのセルを取得
-                    oXLRange = oXLSheet_.Cells
-                    nExistSheet = 1
+                    '開いたシートの名前を取得
+                    '名前が指定した名称と一致するシートがあるとき
+                    If oXLSheet_.Name = Hairetsu.sSheetName Then
+                        '対象シートのセルを取得
+                        oXLRange = oXLSheet_.Cells
+                        nExistSheet = 1
 
-                    ' Cells and Range are taken from the worksheet here, so rows and columns count
-                    ' from the sheet's first cell as in ExcelOpen.
-                    With oXLSheet_
+                        ' Cells and Range are taken from the worksheet here, so rows and columns count
+                        ' from the sheet's first cell as in ExcelOpen.
+                        With oXLSheet_
+
+                            nKyoyou = 0
+
+                            If Hairetsu.stSitsu Is Nothing = False Then
+                                nSitsu = UBound(Hairetsu.stSitsu) + 1
+                                If Hairetsu.stSitsuName Is Nothing = True Then
+                                    .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX)).HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlLeft
+                                    .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX)).IndentLevel = 1
+                                    .Range(.Cells.Columns(nAlphabetX), .Cells(nAlphabetX).Columns(1)).EntireColumn.ColumnWidth = 15
+
+                                Else
+                                    .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX + 1)).HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlLeft
+                                    .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX + 1)).IndentLevel = 1
+                                    .Range(.Cells.Columns(nAlphabetX), .Cells(nAlphabetX + 1).Columns(1)).EntireColumn.ColumnWidth = 15
+                                    .Cells(nBangoY, nAlphabetX) = "室　名"
+
+                                    For nLoop = 0 To nSitsu - 1
+                                        .Cells(nBangoY + nLoop + 1, nAlphabetX) = Hairetsu.stSitsuName(nLoop).Name
+                                    Next
+
+                                    ' Same column layout as ExcelOpen: names, then area one column
+                                    ' right, then effective area one column further.
+                                    nKyoyou = 1
+
+                                End If
+
+                                .Cells(nBangoY, nAlphabetX + nKyoyou) = "面　積（㎡）"
+
+                                For nLoop = 0 To nSitsu - 1
+                                    If Hairetsu.stSitsu(nLoop).Square < 0 Then
+                                        .Cells(nBangoY + nLoop + 1, nAlphabetX + nKyoyou) = 0
+                                    Else
+                                        .Cells(nBangoY + nLoop + 1, nAlphabetX + nKyoyou) = Hairetsu.stSitsu(nLoop).Square / 1000000
+                                    End If
+                                Next
+
+                                If Hairetsu.stYukou Is Nothing = False Then
+
+                                    .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX + 2)).HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlLeft
+                                    .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX + 2)).IndentLevel = 1
+                                    .Range(.Cells.Columns(nAlphabetX), .Cells(nAlphabetX + 2).Columns(1)).EntireColumn.ColumnWidth = 15
+                                    .Cells(nBangoY, nAlphabetX + nKyoyou + 1) = "有効面積（㎡）"
+                                    .Cells(nBangoY, nAlphabetX + nKyoyou + 1).IndentLevel = 1
+
+                                    For nLoop = 0 To nSitsu - 1
+
+                                        nLoop2 = 0
+
+                                        For nIntY = 0 To UBound(Hairetsu.stYukou)
+                                            If Math.Abs((Hairetsu.stSitsu(nLoop).FocusPnt.ptX - Hairetsu.stYukou(nIntY).FocusPnt.ptX)) < 500 And
+                                                  Math.Abs((Hairetsu.stSitsu(nLoop).FocusPnt.ptY - Hairetsu.stYukou(nIntY).FocusPnt.ptY)) < 500 Then
+
+                                                .Cells(nBangoY + nLoop + 1, nAlphabetX + nKyoyou + 1) = Hairetsu.stYukou(nIntY).Square / 1000000
+                                                nLoop2 = 1
+                                                Exit For
+
+                                            End If
+                                        Next
+
+                                        If nLoop2 = 0 Then
+                                            MessageBox.Show("不整形な室は有効面積をExcelに書き出せません。", "注意")
+                                        End If
+
+                                    Next
+                                End If
+
+                            End If
+
+                        End With
+
+                        MessageBox.Show("書き出しが完了しました。", "確認")
+
+                        'COMオブジェクトを開放する<oXLRangeセル1>
+                        Marshal.ReleaseComObject(oXLRange)
+
+                    End If
+
+                Next
+
+                '・対象シートが存在しない場合
+                If nExistSheet = 0 Then
+
+                    oXLSheet = oXLSheets.Add()
+                    oXLSheet.Name = Hairetsu.sSheetName
+                    ' oXLRange is taken only for release; the writes below go through oXLSheet.
+                    oXLRange = oXLSheet.Cells
+
+                    With oXLSheet
 
                         nKyoyou = 0
 
@@ -460,8 +557,6 @@ Public Class ExcelWork
                                     .Cells(nBangoY + nLoop + 1, nAlphabetX) = Hairetsu.stSitsuName(nLoop).Name
                                 Next
 
-                                ' Same column layout as ExcelOpen: names, then area one column
-                                ' right, then effective area one column further.
                                 nKyoyou = 1
 
                             End If
@@ -500,9 +595,9 @@ Public Class ExcelWork
                                     Next
 
                                     If nLoop2 = 0 Then
-                                        MessageBox.Show("不整形な室は有効面積をExcelに書き出せません。", "注意")
+                                        MessageBox.Show("一部の不整形な室は有効面積をExcelに書き出せません。" + vbCrLf _
+                                                        + "（図面への書き出しは完了しています。）", "注意")
                                     End If
-
                                 Next
                             End If
 
@@ -515,107 +610,28 @@ Public Class ExcelWork
                     'COMオブジェクトを開放する<oXLRangeセル1>
                     Marshal.ReleaseComObject(oXLRange)
 
+                    'COMオブジェクトを開放する<oXLSheetシート1>
+                    Marshal.ReleaseComObject(oXLSheet)
+
                 End If
 
-            Next
+                'COMオブジェクトを開放する<oXLSheets全シート>
+                Marshal.ReleaseComObject(oXLSheets)
 
-            '・対象シートが存在しない場合
-            If nExistSheet = 0 Then
-
-                oXLSheet = oXLSheets.Add()
-                oXLSheet.Name = Hairetsu.sSheetName
-                ' oXLRange is taken only for release; the writes below go through oXLSheet.
-                oXLRange = oXLSheet.Cells
-
-                With oXLSheet
-
-                    nKyoyou = 0
-
-                    If Hairetsu.stSitsu Is Nothing = False Then
-                        nSitsu = UBound(Hairetsu.stSitsu) + 1
-                        If Hairetsu.stSitsuName Is Nothing = True Then
-                            .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX)).HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlLeft
-                            .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX)).IndentLevel = 1
-                            .Range(.Cells.Columns(nAlphabetX), .Cells(nAlphabetX).Columns(1)).EntireColumn.ColumnWidth = 15
-
-                        Else
-                            .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX + 1)).HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlLeft
-                            .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX + 1)).IndentLevel = 1
-                            .Range(.Cells.Columns(nAlphabetX), .Cells(nAlphabetX + 1).Columns(1)).EntireColumn.ColumnWidth = 15
-                            .Cells(nBangoY, nAlphabetX) = "室　名"
-
-                            For nLoop = 0 To nSitsu - 1
-                                .Cells(nBangoY + nLoop + 1, nAlphabetX) = Hairetsu.stSitsuName(nLoop).Name
-                            Next
-
-                            nKyoyou = 1
-
-                        End If
-
-                        .Cells(nBangoY, nAlphabetX + nKyoyou) = "面　積（㎡）"
-
-                        For nLoop = 0 To nSitsu - 1
-                            If Hairetsu.stSitsu(nLoop).Square < 0 Then
-                                .Cells(nBangoY + nLoop + 1, nAlphabetX + nKyoyou) = 0
-                            Else
-                                .Cells(nBangoY + nLoop + 1, nAlphabetX + nKyoyou) = Hairetsu.stSitsu(nLoop).Square / 1000000
-                            End If
-                        Next
-
-                        If Hairetsu.stYukou Is Nothing = False Then
-
-                            .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX + 2)).HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlLeft
-                            .Range(.Cells(nBangoY, nAlphabetX), .Cells(nBangoY + nSitsu, nAlphabetX + 2)).IndentLevel = 1
-                            .Range(.Cells.Columns(nAlphabetX), .Cells(nAlphabetX + 2).Columns(1)).EntireColumn.ColumnWidth = 15
-                            .Cells(nBangoY, nAlphabetX + nKyoyou + 1) = "有効面積（㎡）"
-                            .Cells(nBangoY, nAlphabetX + nKyoyou + 1).IndentLevel = 1
-
-                            For nLoop = 0 To nSitsu - 1
-
-                                nLoop2 = 0
-
-                                For nIntY = 0 To UBound(Hairetsu.stYukou)
-                                    If Math.Abs((Hairetsu.stSitsu(nLoop).FocusPnt.ptX - Hairetsu.stYukou(nIntY).FocusPnt.ptX)) < 500 And
-                                          Math.Abs((Hairetsu.stSitsu(nLoop).FocusPnt.ptY - Hairetsu.stYukou(nIntY).FocusPnt.ptY)) < 500 Then
-
-                                        .Cells(nBangoY + nLoop + 1, nAlphabetX + nKyoyou + 1) = Hairetsu.stYukou(nIntY).Square / 1000000
-                                        nLoop2 = 1
-                                        Exit For
-
-                                    End If
-                                Next
-
-                                If nLoop2 = 0 Then
-                                    MessageBox.Show("一部の不整形な室は有効面積をExcelに書き出せません。" + vbCrLf _
-                                                    + "（図面への書き出しは完了しています。）", "注意")
-                                End If
-                            Next
-                        End If
-
-                    End If
-
-                End With
-
-                MessageBox.Show("書き出しが完了しました。", "確認")
-
-                'COMオブジェクトを開放する<oXLRangeセル1>
-                Marshal.ReleaseComObject(oXLRange)
-
-                'COMオブジェクトを開放する<oXLSheetシート1>
-                Marshal.ReleaseComObject(oXLSheet)
-
-            End If
-
-            'COMオブジェクトを開放する<oXLSheets全シート>
-            Marshal.ReleaseComObject(oXLSheets)
-
-            ' The new workbook is written to disk only if the user confirms the save dialog. On
-            ' cancel, Close(False) drops it and the table exists nowhere.
-            If Form1.SaveFileDialog1.ShowDialog() = DialogResult.OK Then
-                ' SaveAs uses the file name from the dialog as chosen, with Excel's default format
-                ' for the file.
-                oXLBook.SaveAs(Form1.SaveFileDialog1.FileName)
-            End If
+                ' The new workbook is written to disk only if the user confirms the save dialog. On
+                ' cancel, Close(False) drops it and the table exists nowhere.
+                If Form1.SaveFileDialog1.ShowDialog() = DialogResult.OK Then
+                    ' SaveAs uses the file name from the dialog as chosen, with Excel's default format
+                    ' for the file.
+                    oXLBook.SaveAs(Form1.SaveFileDialog1.FileName)
+                End If
+            Catch
+                ' A failing Excel call still closes the book unsaved and quits Excel, so no hidden
+                ' Excel process is left running; the error then goes on.
+                If oXLBook IsNot Nothing Then oXLBook.Close(False)
+                oXLApp.Quit()
+                Throw
+            End Try
 
             'ブックを閉じる
             oXLBook.Close(False)

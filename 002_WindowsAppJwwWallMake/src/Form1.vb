@@ -29,11 +29,11 @@ Public Class Form1
         If TextBox1.Text = "" Then
             iDecimal = 0
         Else
-            If CInt(TextBox1.Text) > 6 Then
+            If Val(TextBox1.Text) > 6 Then
                 MessageBox.Show("桁数は6とします。", "注意")
                 iDecimal = 6
             Else
-                iDecimal = CInt(TextBox1.Text)
+                iDecimal = Val(TextBox1.Text)
             End If
         End If
         iCngTxtType = Val(TextBox2.Text)

@@ -199,21 +199,24 @@ Public Class KaikoWork
                             End If
 
                             ' Rebuilds the center line through the snapped point, perpendicular to
-                            ' the matched segment, with CntrLng / 2 to each side.
-                            kx1 = KijunSen(0)
-                            ky1 = KijunSen(1)
-                            kx2 = kx1 + MyCal.NormalVectorLC(
-                                MyCal.VectorToUnitC(
-                                MyCal.AxisToVectorC(w1x1, w1y1, w1x2, w1y2))).amtX * CntrLng / 2
-                            ky2 = ky1 + MyCal.NormalVectorLC(
-                                MyCal.VectorToUnitC(
-                                MyCal.AxisToVectorC(w1x1, w1y1, w1x2, w1y2))).amtY * CntrLng / 2
-                            dK1 = kx1 + MyCal.NormalVectorRC(
-                                MyCal.VectorToUnitC(
-                                MyCal.AxisToVectorC(w1x1, w1y1, w1x2, w1y2))).amtX * CntrLng / 2
-                            dK2 = ky1 + MyCal.NormalVectorRC(
-                                MyCal.VectorToUnitC(
-                                MyCal.AxisToVectorC(w1x1, w1y1, w1x2, w1y2))).amtY * CntrLng / 2
+                            ' the matched segment, with CntrLng / 2 to each side. With no segment
+                            ' matched, the stored axis point and center line stay as they are.
+                            If Lngy = 1 Then
+                                kx1 = KijunSen(0)
+                                ky1 = KijunSen(1)
+                                kx2 = kx1 + MyCal.NormalVectorLC(
+                                    MyCal.VectorToUnitC(
+                                    MyCal.AxisToVectorC(w1x1, w1y1, w1x2, w1y2))).amtX * CntrLng / 2
+                                ky2 = ky1 + MyCal.NormalVectorLC(
+                                    MyCal.VectorToUnitC(
+                                    MyCal.AxisToVectorC(w1x1, w1y1, w1x2, w1y2))).amtY * CntrLng / 2
+                                dK1 = kx1 + MyCal.NormalVectorRC(
+                                    MyCal.VectorToUnitC(
+                                    MyCal.AxisToVectorC(w1x1, w1y1, w1x2, w1y2))).amtX * CntrLng / 2
+                                dK2 = ky1 + MyCal.NormalVectorRC(
+                                    MyCal.VectorToUnitC(
+                                    MyCal.AxisToVectorC(w1x1, w1y1, w1x2, w1y2))).amtY * CntrLng / 2
+                            End If
                         End If
                         ' LX, LY and RX, RY are the two wall faces, W2 / 2 from the axis point
                         ' along each half of the center line. For example, a 200 wide wall gives

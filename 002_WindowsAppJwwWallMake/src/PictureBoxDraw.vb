@@ -208,6 +208,7 @@ Public Class PictureBoxDraw
                 p.DashStyle = System.Drawing.Drawing2D.DashStyle.Solid
 
                 g.DrawLine(p, pnt_x, pnt_y, XMax_tmp, YMax_tmp)
+                p.Dispose()
 
             End If
 
@@ -552,8 +553,9 @@ Public Class PictureBoxDraw
         End If
 
         ' The Graphics is released before the bitmap is handed over; the bitmap stays in use as
-        ' the PictureBox image.
+        ' the PictureBox image, and the one it replaces is released.
         g.Dispose()
+        If MyPictureBox.Image IsNot Nothing Then MyPictureBox.Image.Dispose()
         MyPictureBox.Image = fig
     End Sub
 

@@ -431,7 +431,7 @@ L0:
 
         ' Shifting every line up one place and then shrinking by one drops the file's first line.
         ' The file needs at least two lines: a one-line file leaves an empty array, and the cn
-        ' assignment below then throws.
+        ' assignment below then throws for a chosen type.
         For i = 0 To CurrnL2 - 1   '文字列を横にシフトして、TextTypeに関する行を再定義
             sArrayJ(i) = sArrayJ(i + 1)                       'シフトしたテキスト文字列を新Jwwファイルに書くことで、
         Next      '文字タイプを変更する。
@@ -445,7 +445,8 @@ L0:
                 CurrnLY = i                ' "cn"が出てくる行数
             End If
         Next
-        sArrayJ(CurrnLY) = "cn" & iCngTxtType
+        ' Type 0 keeps the file's own cn line.
+        If iCngTxtType <> 0 Then sArrayJ(CurrnLY) = "cn" & iCngTxtType
 
         CurrnLY = 0
         CurrnL2 = UBound(sArrayJ)
@@ -965,21 +966,21 @@ L0:
                     If stYukou(i).Square <> 0 Then
                         dblSquare = stYukou(i).Square / 1000000
                         If iDecimal = 0 Then
-                            sSquareTxt = Format(dblSquare, "#,###").ToString    '０位まで
+                            sSquareTxt = Format(dblSquare, "#,##0").ToString    '０位まで
                         ElseIf iDecimal = 1 Then
-                            sSquareTxt = Format(dblSquare, "#,###.0").ToString    '１位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.0").ToString    '１位まで
                         ElseIf iDecimal = 2 Then
-                            sSquareTxt = Format(dblSquare, "#,###.00").ToString    '２位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.00").ToString    '２位まで
                         ElseIf iDecimal = 3 Then
-                            sSquareTxt = Format(dblSquare, "#,###.000").ToString    '３位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.000").ToString    '３位まで
                         ElseIf iDecimal = 4 Then
-                            sSquareTxt = Format(dblSquare, "#,###.0000").ToString    '４位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.0000").ToString    '４位まで
                         ElseIf iDecimal = 5 Then
-                            sSquareTxt = Format(dblSquare, "#,###.00000").ToString    '５位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.00000").ToString    '５位まで
                         ElseIf iDecimal = 6 Then
-                            sSquareTxt = Format(dblSquare, "#,###.000000").ToString    '６位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.000000").ToString    '６位まで
                         Else
-                            sSquareTxt = Format(dblSquare, "#,###.000000").ToString
+                            sSquareTxt = Format(dblSquare, "#,##0.000000").ToString
                         End If
                         ' Effective areas always use brackets and ㎡, whatever Jww_u2Flg holds.
                         sSquareTxt = "(" & sSquareTxt & "㎡)"

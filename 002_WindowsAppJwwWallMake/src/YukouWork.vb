@@ -206,7 +206,8 @@ Public Class YukouWork
                 PCnt = 0
                 ReDim stYukou(cnt).PolyLine(UB)
                 Cha = 1
-                While SeikiVectNo = 0 And PCnt < UB - 10
+                ' One step a line at most, so PolyLine(UB) holds every point of a trace.
+                While SeikiVectNo = 0 And PCnt <= UB
 
                     If Cha = 1 Then
                         wEnx = stAllLine(StEn).EnPoint.ptX
@@ -250,20 +251,22 @@ Public Class YukouWork
 
                     Next J
 
-                    ' Closure is judged only by StEn being back at I. If the first step finds no
-                    ' match, StEn is still I, so the trace counts as closed with one unset point.
-                    ' On later steps a failed search retries the same point until the step limit.
-                    If StEn = I Then SeikiVectNo = 1
+                    ' Closure is judged by a match that brings StEn back to I; J <= UB only when
+                    ' the search found one. If the first step finds none, StEn is still I but the
+                    ' trace is not closed. A failed search retries the same point until the step
+                    ' limit.
+                    If StEn = I And J <= UB Then SeikiVectNo = 1
 
                     PCnt = PCnt + 1
 
                 End While
 
 
-                ' A trace that hits the step limit is still kept, as a single default point, and
-                ' cnt still advances.
+                ' A trace that hits the step limit is no room: cnt does not advance, so the next
+                ' trace or the final cut drops its slot.
                 If SeikiVectNo = 0 Then
                     ReDim stYukou(cnt).PolyLine(0)
+                    Continue For
 
                 Else
                     ReDim Preserve stYukou(cnt).PolyLine(PCnt - 1)
