@@ -37,7 +37,7 @@ Public Class DataWork
 
         Dim i, j, k, n, us, iLen, iRow, iLine, iSum As Integer
         ' Sized to the file's line count before the scan below, so any number of markers fits.
-        Dim iEndNum(9) As Double
+        Dim iEndNum() As Double
         Dim sLine As String
         Dim ptPos(3) As Double
         Dim iLin As Integer
@@ -276,7 +276,7 @@ Public Class DataWork
     Sub DataIn2()
 
         Dim i, j, k, us, iLen As Integer
-        Dim iEndNum(9) As Double
+        Dim iEndNum() As Double
         Dim sLine As String
         Dim ptPos(3) As Double
         Dim iLin As Integer
