@@ -44,8 +44,8 @@ Public Class SunpoWork
                 stSunpoX.EdgeCR = edgeCR
                 Dim hiDst(imax) As Double
 
-                ' Sized for one entry per segment here, then resized at 165 to the ticks actually
-                ' kept plus two.
+                ' Sized for one entry per segment here, then resized after the tick loop to the
+                ' ticks actually kept plus two.
                 ReDim stSunpoX.Dstns(imax)
                 ReDim stSunpoX.EachPnt(imax)
 
@@ -134,7 +134,7 @@ Public Class SunpoWork
                 stSunpoX.Main.EnPoint.ptX = wrt1ModX
                 stSunpoX.Main.EnPoint.ptY = wrt1ModY
 
-                ' This must stay ahead of the loop at 132, which reuses w1Wk,w2Wk for polyline
+                ' This must stay ahead of the tick loop, which reuses w1Wk,w2Wk for polyline
                 ' vertices. The unit vector points from the nearest endpoint toward the far end of
                 ' its segment and sets the tick direction.
                 unitXSin = MyCal.AxisToUnitC(w1Wk, w2Wk, wDst0x, wDst0y).amtX
@@ -190,7 +190,7 @@ Public Class SunpoWork
                         ' line's direction. Any error therefore builds up from tick 0 onward.
                         stSunpoX.EachPnt(j).StPoint.ptX = stSunpoX.EachPnt(j - 1).StPoint.ptX + MyCal.AxisToUnitC(pt1Wk, pt2Wk, wrt1ModX, wrt1ModY).amtX * stSunpoX.Dstns(j)
                         stSunpoX.EachPnt(j).StPoint.ptY = stSunpoX.EachPnt(j - 1).StPoint.ptY + MyCal.AxisToUnitC(pt1Wk, pt2Wk, wrt1ModX, wrt1ModY).amtY * stSunpoX.Dstns(j)
-                        ' The tick runs uCR long from its point, in the direction found at 117.
+                        ' The tick runs uCR long from its point, in the direction unitXSin,unitYSin.
                         stSunpoX.EachPnt(j).EnPoint.ptX = stSunpoX.EachPnt(j).StPoint.ptX + unitXSin * uCR
                         stSunpoX.EachPnt(j).EnPoint.ptY = stSunpoX.EachPnt(j).StPoint.ptY + unitYSin * uCR
 
@@ -259,7 +259,7 @@ Public Class SunpoWork
                 dstwork = 100000000.0#
 
                 ' Same nearest-endpoint search as for X. jmax again ends up as the nearest
-                ' segment's index and is reset at 286.
+                ' segment's index and is reset before the tick loop.
                 For i = 0 To imax
                     w1X0 = YAxis(i).StPoint.ptX
                     w1Y0 = YAxis(i).StPoint.ptY
@@ -318,7 +318,7 @@ Public Class SunpoWork
                 stSunpoY.Main.EnPoint.ptX = wrt1ModX
                 stSunpoY.Main.EnPoint.ptY = wrt1ModY
 
-                ' As at 117, this must come before the loop that overwrites w1Wk,w2Wk.
+                ' As for X, this must come before the loop that overwrites w1Wk,w2Wk.
                 unitXSin = MyCal.AxisToUnitC(w1Wk, w2Wk, wDst0x, wDst0y).amtX
                 unitYSin = MyCal.AxisToUnitC(w1Wk, w2Wk, wDst0x, wDst0y).amtY
 
@@ -369,7 +369,7 @@ Public Class SunpoWork
                     End If
                 Next i
 
-                ' Same layout as at 165: ticks 0..j-1, then two connector slots.
+                ' Same layout as for X: ticks 0..j-1, then two connector slots.
                 ReDim Preserve stSunpoY.Dstns(j + 1)
                 ReDim Preserve stSunpoY.EachPnt(j + 1)
 
@@ -478,7 +478,7 @@ Public Class SunpoWork
                 stSunpoW.Main.EnPoint.ptX = wrt1ModX
                 stSunpoW.Main.EnPoint.ptY = wrt1ModY
 
-                ' As at 117, this must come before the loop that overwrites w1Wk,w2Wk.
+                ' As for X, this must come before the loop that overwrites w1Wk,w2Wk.
                 unitXSin = MyCal.AxisToUnitC(w1Wk, w2Wk, wDst0x, wDst0y).amtX
                 unitYSin = MyCal.AxisToUnitC(w1Wk, w2Wk, wDst0x, wDst0y).amtY
 
@@ -527,7 +527,7 @@ Public Class SunpoWork
                     End If
                 Next i
 
-                ' Same layout as at 165: ticks 0..j-1, then two connector slots.
+                ' Same layout as for X: ticks 0..j-1, then two connector slots.
                 ReDim Preserve stSunpoW.Dstns(j + 1)
                 ReDim Preserve stSunpoW.EachPnt(j + 1)
 
