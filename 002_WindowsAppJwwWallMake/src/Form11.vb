@@ -17,7 +17,7 @@ Public Class Form11
 
         ListBox1.Items.Clear()
         For Cnt = 0 To UBound(Hairetsu.stSitsu)
-            ListBox1.Items.Add((Cnt + 1).ToString + " : " + Format(Hairetsu.stSitsu(Cnt).Square / 1000000, "#,##0.0").ToString + "㎡")
+            ListBox1.Items.Add((Cnt + 1).ToString + " : " + Format(Hairetsu.stSitsu(Cnt).Square / 1000000, "#,##0.0") + "㎡")
         Next
 
         If TotalFlg = 1 Then

@@ -18,7 +18,7 @@ Public Class Form13
         ' Square / 1000000 gives ㎡, so 15000000 shows as "1 : 15.0㎡".
         For Cnt = 0 To stUBound
             '1: 15㎡ の形
-            Num(Cnt) = (Cnt + 1).ToString + " : " + Format(Hairetsu.stSitsu(Cnt).Square / 1000000, "#,##0.0").ToString + "㎡"
+            Num(Cnt) = (Cnt + 1).ToString + " : " + Format(Hairetsu.stSitsu(Cnt).Square / 1000000, "#,##0.0") + "㎡"
         Next
 
         ListBox1.Items.Clear()
@@ -82,7 +82,7 @@ Public Class Form13
                 ' text.
                 If Hairetsu.stSitsu(i).Square < 0 Then
                     Hairetsu.stSitsu(i).Square = Hairetsu.stSitsu(i).Square * -1
-                    Num(i) = (i + 1).ToString + " : " + Format(Hairetsu.stSitsu(i).Square / 1000000, "#,##0.0").ToString + "㎡"
+                    Num(i) = (i + 1).ToString + " : " + Format(Hairetsu.stSitsu(i).Square / 1000000, "#,##0.0") + "㎡"
                 End If
             Next
 
@@ -118,7 +118,7 @@ Public Class Form13
             Hairetsu.TotalSq = Hairetsu.TotalSq + TempS
         Next
 
-        StrText = Format(Hairetsu.TotalSq / 1000000, "#,##0.##").ToString
+        StrText = Format(Hairetsu.TotalSq / 1000000, "#,##0.##")
         If StrText <> 0 Then
             MessageBox.Show("室面積の合計は " + StrText + "㎡です。")
         End If

@@ -21,7 +21,7 @@ Public Class Form6
         ListBox1.Items.Clear()
         For Cnt As Integer = 0 To UBound(Hairetsu.stSitsu)
             If Hairetsu.stSitsuName(Cnt).Name = "" Then
-                ListBox1.Items.Add((Cnt + 1).ToString + " : " + Format(Hairetsu.stSitsu(Cnt).Square / 1000000, "#,##0.0").ToString + "㎡")
+                ListBox1.Items.Add((Cnt + 1).ToString + " : " + Format(Hairetsu.stSitsu(Cnt).Square / 1000000, "#,##0.0") + "㎡")
             Else
                 ListBox1.Items.Add((Cnt + 1).ToString + " : " + Hairetsu.stSitsuName(Cnt).Name)
             End If

@@ -191,14 +191,14 @@ Public Class PictureBoxDraw
             LnPnt(2) = EachLine(i).ItWall.EnPoint.ptX
             LnPnt(3) = EachLine(i).ItWall.EnPoint.ptY * -1
 
-            pnt_x = CType(LnPnt(0), Single)
-            pnt_y = CType(LnPnt(1), Single)
+            pnt_x = LnPnt(0)
+            pnt_y = LnPnt(1)
 
             pnt_x = pnt_x / zoom - moveX_Pic
             pnt_y = pnt_y / zoom - moveY_Pic
 
-            XMax_tmp = CType(LnPnt(2), Single)
-            YMax_tmp = CType(LnPnt(3), Single)
+            XMax_tmp = LnPnt(2)
+            YMax_tmp = LnPnt(3)
 
             XMax_tmp = XMax_tmp / zoom - moveX_Pic
             YMax_tmp = YMax_tmp / zoom - moveY_Pic
@@ -302,7 +302,7 @@ Public Class PictureBoxDraw
                         ' Square is divided by 1,000,000 before the ㎡ sign, so it holds square
                         ' millimetres; 12,345,678 shows as "12.35㎡". The area sits 1.25 × MojiPit,
                         ' which is 12.5 pixels, below the number.
-                        chr = Format(stSitsu(i).Square / 1000000, "#,##0.##").ToString & "㎡"
+                        chr = Format(stSitsu(i).Square / 1000000, "#,##0.##") & "㎡"
                         Moj_Leng = chr.Length
 
                         Moji_X = Moji_X / zoom - moveX_Pic - ((MojiFont * Moj_Leng) / 2)
@@ -396,7 +396,7 @@ Public Class PictureBoxDraw
 
                         fnt = New Font("ＭＳ Ｐゴシック", MojiFont)
                         br = New SolidBrush(Color.Black)
-                        chr = Format(stSitsu(i).Square / 1000000, "#,##0.##").ToString & "㎡"
+                        chr = Format(stSitsu(i).Square / 1000000, "#,##0.##") & "㎡"
                         Moj_Leng = chr.Length
 
                         If stSitsu(i).Iland = 1 Then
@@ -536,7 +536,7 @@ Public Class PictureBoxDraw
                         br = New SolidBrush(Color.Blue)
                         ' Example: Square 10,000,000, Square_P 12,000,000 and Square_C 2,000,000
                         ' read "10㎡ (12㎡-2㎡)".
-                        chr = Format(stSitsu(i).Square / 1000000, "#,##0.##").ToString & "㎡ " & "(" & Format((stSitsu(i).Square_P / 1000000), "#,##0.##").ToString & "㎡" & "-" & Format((stSitsu(i).Square_C / 1000000), "#,##0.##").ToString & "㎡)"
+                        chr = Format(stSitsu(i).Square / 1000000, "#,##0.##") & "㎡ " & "(" & Format((stSitsu(i).Square_P / 1000000), "#,##0.##") & "㎡" & "-" & Format((stSitsu(i).Square_C / 1000000), "#,##0.##") & "㎡)"
                         Moj_Leng = chr.Length
 
                         Moji_X = Moji_X / zoom - moveX_Pic - ((MojiFont * Moj_Leng) / 2) + (MojiFont * 2)

@@ -16,7 +16,7 @@ Public Class SquareWork
     ''' separators. Example: 12,345,678 gives "12.346".
     ''' </summary>
     Public Sub MensekiDny(ByRef str As String)
-        str = Format(TotalSq / 1000000, "#,##0.000").ToString
+        str = Format(TotalSq / 1000000, "#,##0.000")
     End Sub
 
     Public Sub ReplaceDecimal(num As Integer)
@@ -1801,14 +1801,14 @@ Public Class SquareWork
         ' The total is shown only when KaniFlg is 0 and no room is nested, or whenever KaniFlg is
         ' 1.
         If KaniFlg = 0 And IlandFlg = 0 Then
-            Dim NumberS As String = Format(TotalSq / 1000000, "#,##0.000").ToString
+            Dim NumberS As String = Format(TotalSq / 1000000, "#,##0.000")
             ' The string is compared with 0 as a number, so a total that formats as 0.000 shows no
             ' message.
             If NumberS <> 0 Then
                 MessageBox.Show("室面積の合計は " & NumberS & " ㎡です。")
             End If
         ElseIf KaniFlg = 1 Then
-            Dim NumberS As String = Format(TotalSq / 1000000, "#,##0.000").ToString
+            Dim NumberS As String = Format(TotalSq / 1000000, "#,##0.000")
             MessageBox.Show("面積の合計は " & NumberS & " ㎡です。")
         End If
 

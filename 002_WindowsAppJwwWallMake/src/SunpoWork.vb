@@ -20,9 +20,9 @@ Public Class SunpoWork
 
         ' All drawing sizes shrink as iScale grows. For example, iScale = 100 gives ShortenCR 0.3,
         ' tick length uCR 0.1 and EdgeCR 0.005.
-        Dim ShortenCR As Single = CSng(30 / iScale)
-        Dim uCR As Single = CSng(10 / iScale)
-        Dim edgeCR As Single = CSng(0.5 / iScale)
+        Dim ShortenCR As Single = 30 / iScale
+        Dim uCR As Single = 10 / iScale
+        Dim edgeCR As Single = 0.5 / iScale
 
         Dim unitXSin As Double, unitYSin As Double
         ' A fixed reference point far to the lower left. The same point is used for every axis, so
@@ -56,10 +56,10 @@ Public Class SunpoWork
                 lastY2 = XAxis(imax).EnPoint.ptY
 
                 'X軸での基準点 (Wallごと)
-                xCR = CSng(MyCal.NormalPntToSegLineC(kijunX, kijunY, _
-                                                     lastX1, lastY1, lastX2, lastY2).ptX)
-                yCR = CSng(MyCal.NormalPntToSegLineC(kijunX, kijunY, _
-                                    lastX1, lastY1, lastX2, lastY2).ptY)
+                xCR = MyCal.NormalPntToSegLineC(kijunX, kijunY, _
+                                                     lastX1, lastY1, lastX2, lastY2).ptX
+                yCR = MyCal.NormalPntToSegLineC(kijunX, kijunY, _
+                                    lastX1, lastY1, lastX2, lastY2).ptY
 
                 ' xCR,yCR is the foot of the perpendicular from the reference point onto the last
                 ' segment's line. The search below uses the segment from the reference point to
@@ -251,10 +251,10 @@ Public Class SunpoWork
                 lastY2 = YAxis(imax).EnPoint.ptY
 
                 'Y軸での基準点 (Wallごと)
-                xCR = CSng(MyCal.NormalPntToSegLineC(kijunX, kijunY, _
-                                                     lastX1, lastY1, lastX2, lastY2).ptX)
-                yCR = CSng(MyCal.NormalPntToSegLineC(kijunX, kijunY, _
-                                    lastX1, lastY1, lastX2, lastY2).ptY)
+                xCR = MyCal.NormalPntToSegLineC(kijunX, kijunY, _
+                                                     lastX1, lastY1, lastX2, lastY2).ptX
+                yCR = MyCal.NormalPntToSegLineC(kijunX, kijunY, _
+                                    lastX1, lastY1, lastX2, lastY2).ptY
 
                 dstwork = 100000000.0#
 
@@ -413,10 +413,10 @@ Public Class SunpoWork
                 lastY2 = WAxis(imax).EnPoint.ptY
 
                 'W軸での基準点 (Wallごと)
-                xCR = CSng(MyCal.NormalPntToSegLineC(kijunX, kijunY, _
-                                                     lastX1, lastY1, lastX2, lastY2).ptX)
-                yCR = CSng(MyCal.NormalPntToSegLineC(kijunX, kijunY, _
-                                    lastX1, lastY1, lastX2, lastY2).ptY)
+                xCR = MyCal.NormalPntToSegLineC(kijunX, kijunY, _
+                                                     lastX1, lastY1, lastX2, lastY2).ptX
+                yCR = MyCal.NormalPntToSegLineC(kijunX, kijunY, _
+                                    lastX1, lastY1, lastX2, lastY2).ptY
 
                 dstwork = 100000000.0#
 

@@ -802,21 +802,21 @@ L0:
                         ' places.
                         dblSquare = stSitsu(i).Square / 1000000
                         If iDecimal = 0 Then
-                            sSquareTxt = Format(dblSquare, "#,##0").ToString    '０位まで
+                            sSquareTxt = Format(dblSquare, "#,##0")    '０位まで
                         ElseIf iDecimal = 1 Then
-                            sSquareTxt = Format(dblSquare, "#,##0.0").ToString    '１位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.0")    '１位まで
                         ElseIf iDecimal = 2 Then
-                            sSquareTxt = Format(dblSquare, "#,##0.00").ToString    '２位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.00")    '２位まで
                         ElseIf iDecimal = 3 Then
-                            sSquareTxt = Format(dblSquare, "#,##0.000").ToString    '３位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.000")    '３位まで
                         ElseIf iDecimal = 4 Then
-                            sSquareTxt = Format(dblSquare, "#,##0.0000").ToString    '４位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.0000")    '４位まで
                         ElseIf iDecimal = 5 Then
-                            sSquareTxt = Format(dblSquare, "#,##0.00000").ToString    '５位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.00000")    '５位まで
                         ElseIf iDecimal = 6 Then
-                            sSquareTxt = Format(dblSquare, "#,##0.000000").ToString    '６位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.000000")    '６位まで
                         Else
-                            sSquareTxt = Format(dblSquare, "#,##0.000000").ToString
+                            sSquareTxt = Format(dblSquare, "#,##0.000000")
                         End If
 
                         ' A negative area prints as zero.
@@ -868,21 +868,21 @@ L0:
                     If TotalFlg = 1 Then
                         dblSquare = TotalSq / 1000000
                         If iDecimal = 0 Then
-                            sSquareTxt = Format(dblSquare, "#,##0").ToString    '０位まで
+                            sSquareTxt = Format(dblSquare, "#,##0")    '０位まで
                         ElseIf iDecimal = 1 Then
-                            sSquareTxt = Format(dblSquare, "#,##0.0").ToString    '１位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.0")    '１位まで
                         ElseIf iDecimal = 2 Then
-                            sSquareTxt = Format(dblSquare, "#,##0.00").ToString    '２位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.00")    '２位まで
                         ElseIf iDecimal = 3 Then
-                            sSquareTxt = Format(dblSquare, "#,##0.000").ToString    '３位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.000")    '３位まで
                         ElseIf iDecimal = 4 Then
-                            sSquareTxt = Format(dblSquare, "#,##0.0000").ToString    '４位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.0000")    '４位まで
                         ElseIf iDecimal = 5 Then
-                            sSquareTxt = Format(dblSquare, "#,##0.00000").ToString    '５位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.00000")    '５位まで
                         ElseIf iDecimal = 6 Then
-                            sSquareTxt = Format(dblSquare, "#,##0.000000").ToString    '６位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.000000")    '６位まで
                         Else
-                            sSquareTxt = Format(dblSquare, "#,##0.000000").ToString
+                            sSquareTxt = Format(dblSquare, "#,##0.000000")
                         End If
 
                         If Jww_u2Flg = 2 Then
@@ -966,21 +966,21 @@ L0:
                     If stYukou(i).Square <> 0 Then
                         dblSquare = stYukou(i).Square / 1000000
                         If iDecimal = 0 Then
-                            sSquareTxt = Format(dblSquare, "#,##0").ToString    '０位まで
+                            sSquareTxt = Format(dblSquare, "#,##0")    '０位まで
                         ElseIf iDecimal = 1 Then
-                            sSquareTxt = Format(dblSquare, "#,##0.0").ToString    '１位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.0")    '１位まで
                         ElseIf iDecimal = 2 Then
-                            sSquareTxt = Format(dblSquare, "#,##0.00").ToString    '２位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.00")    '２位まで
                         ElseIf iDecimal = 3 Then
-                            sSquareTxt = Format(dblSquare, "#,##0.000").ToString    '３位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.000")    '３位まで
                         ElseIf iDecimal = 4 Then
-                            sSquareTxt = Format(dblSquare, "#,##0.0000").ToString    '４位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.0000")    '４位まで
                         ElseIf iDecimal = 5 Then
-                            sSquareTxt = Format(dblSquare, "#,##0.00000").ToString    '５位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.00000")    '５位まで
                         ElseIf iDecimal = 6 Then
-                            sSquareTxt = Format(dblSquare, "#,##0.000000").ToString    '６位まで
+                            sSquareTxt = Format(dblSquare, "#,##0.000000")    '６位まで
                         Else
-                            sSquareTxt = Format(dblSquare, "#,##0.000000").ToString
+                            sSquareTxt = Format(dblSquare, "#,##0.000000")
                         End If
                         ' Effective areas always use brackets and ㎡, whatever Jww_u2Flg holds.
                         sSquareTxt = "(" & sSquareTxt & "㎡)"

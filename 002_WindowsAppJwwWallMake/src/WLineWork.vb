@@ -1404,7 +1404,7 @@ Public Class WLineWork
             End If
 
             ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-            st = CSng(WallMax * 3)
+            st = WallMax * 3
             ' st caps how far an edge line may reach, at three wall thicknesses. For example,
             ' WallMax = 120 allows up to 360. Only b(0) (start end) and b(1) (end end) exist per
             ' face. Entries left unset keep their default values, so a caller must treat them as
