@@ -1000,9 +1000,9 @@ Public Class DataWork
 
 
         If LineSum < 0 Then LineSum = 0
-        ' DataIn leaves LineSum at -1 for an empty file, so it is clamped first. The sum reduces
-        ' to LineSum + us - 1; for example, 12 and 4 give 15.
-        LineSum = LineSum + (us - 1) + 1 - 1
+        ' DataIn leaves LineSum at -1 for an empty file, so it is clamped first. For example, 12
+        ' and 4 give 15.
+        LineSum = LineSum + us - 1
     End Sub
 
 End Class
