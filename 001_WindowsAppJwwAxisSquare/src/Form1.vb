@@ -252,7 +252,7 @@ RETRY2:                     MyForm3.Label4.Text = "ライセンスキーが異�
                         MyForm11.TotalFlg = 2
                     End If
                     MyForm11.ShowDialog()
-                    ' キャンセル処理（追加）
+                    ' キャンセル処理
                     If MyForm11.Cancelflg = 1 Then
                         ' Cancelling skips all output. Execution still falls through to Purge
                         ' below.
