@@ -99,7 +99,7 @@ Public Class WLineWork
 
         Dim i, k, f, u, t, w1, w2, w3, Flag As Integer
         Dim qq1 As Integer
-        Dim sin1, sin2, ll, kaku, kaku2, kaku3 As Double
+        Dim Ang1, Ang2, Ang3, kaku, kaku2, kaku3 As Double
         Dim stx, sty, enx, eny As Double
         Dim v2() As Integer
         Dim Lkaku() As Double
@@ -182,38 +182,38 @@ Public Class WLineWork
 
         ' If there are fewer than two or three families, the missing angle keeps -10 rad (about
         ' -573 degrees). This lies outside every steepness range below.
-        sin1 = -10
+        Ang1 = -10
 
         u = UBound(Lkaku)
         k = -1
         For i = 0 To u
             ' Families are ranked by size using a strict >, so on a tie the earliest family wins.
-            ' sin1 is the largest family, sin2 the next, and ll the third.
+            ' Ang1 is the largest family, Ang2 the next, and Ang3 the third.
             If v2(i) > k Then
                 k = v2(i)
-                sin1 = Lkaku(i)
+                Ang1 = Lkaku(i)
             End If
         Next
 
-        sin2 = -10
+        Ang2 = -10
 
         u = UBound(Lkaku)
         k = -1
         For i = 0 To u
-            If Math.Abs(Lkaku(i) - sin1) > 0.01 And v2(i) > k Then
+            If Math.Abs(Lkaku(i) - Ang1) > 0.01 And v2(i) > k Then
                 k = v2(i)
-                sin2 = Lkaku(i)
+                Ang2 = Lkaku(i)
             End If
         Next
 
-        ll = -10
+        Ang3 = -10
 
         u = UBound(Lkaku)
         k = -1
         For i = 0 To u
-            If Math.Abs(Lkaku(i) - sin1) > 0.01 And (Math.Abs(Lkaku(i) - sin2) > 0.01) And v2(i) > k Then
+            If Math.Abs(Lkaku(i) - Ang1) > 0.01 And (Math.Abs(Lkaku(i) - Ang2) > 0.01) And v2(i) > k Then
                 k = v2(i)
-                ll = Lkaku(i)
+                Ang3 = Lkaku(i)
             End If
         Next
 
@@ -222,20 +222,20 @@ Public Class WLineWork
         w2 = 0
         w3 = 0
 
-        ' The first of sin1, sin2 and ll that lies within 30 degrees of vertical (either sign,
+        ' The first of Ang1, Ang2 and Ang3 that lies within 30 degrees of vertical (either sign,
         ' either direction) is the family that gets Cood 0 and fills XAxis. And binds tighter than
         ' Or, so each pair of bounds is one range.
-        If MyCal.RadToDeg(sin1) >= 60 And MyCal.RadToDeg(sin1) <= 120 Or MyCal.RadToDeg(sin1) >= 240 And MyCal.RadToDeg(sin1) <= 300 Or MyCal.RadToDeg(sin1) >= -120 And MyCal.RadToDeg(sin1) <= -60 Or MyCal.RadToDeg(sin1) >= -300 And MyCal.RadToDeg(sin1) <= -240 Then
+        If MyCal.RadToDeg(Ang1) >= 60 And MyCal.RadToDeg(Ang1) <= 120 Or MyCal.RadToDeg(Ang1) >= 240 And MyCal.RadToDeg(Ang1) <= 300 Or MyCal.RadToDeg(Ang1) >= -120 And MyCal.RadToDeg(Ang1) <= -60 Or MyCal.RadToDeg(Ang1) >= -300 And MyCal.RadToDeg(Ang1) <= -240 Then
             For i = 0 To u
-                If Math.Abs(EachLine(i).LineAng - sin1) < 0.01 Or Math.Abs(EachLine(i).LineAng - (sin1 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (sin1 - kaku)) < 0.01 Then
+                If Math.Abs(EachLine(i).LineAng - Ang1) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 - kaku)) < 0.01 Then
                     EachLine(i).Cood = 0
                     DsBSXA(w1) = EachLine(i).DsdFrmBS
                     w1 = w1 + 1
-                ElseIf Math.Abs(EachLine(i).LineAng - sin2) < 0.01 Or Math.Abs(EachLine(i).LineAng - (sin2 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (sin2 - kaku)) < 0.01 Then
+                ElseIf Math.Abs(EachLine(i).LineAng - Ang2) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 - kaku)) < 0.01 Then
                     EachLine(i).Cood = 1
                     DsBSYA(w2) = EachLine(i).DsdFrmBS
                     w2 = w2 + 1
-                ElseIf Math.Abs(EachLine(i).LineAng - ll) < 0.01 Or Math.Abs(EachLine(i).LineAng - (ll + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (ll - kaku)) < 0.01 Then
+                ElseIf Math.Abs(EachLine(i).LineAng - Ang3) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 - kaku)) < 0.01 Then
                     EachLine(i).Cood = 2
                     DsBSWA(w3) = EachLine(i).DsdFrmBS
                     w3 = w3 + 1
@@ -245,19 +245,19 @@ Public Class WLineWork
                     EachLine(i).Cood = 3
                 End If
             Next
-        ElseIf MyCal.RadToDeg(sin2) >= 60 And MyCal.RadToDeg(sin2) <= 120 Or MyCal.RadToDeg(sin2) >= 240 And MyCal.RadToDeg(sin2) <= 300 Or MyCal.RadToDeg(sin2) >= -120 And MyCal.RadToDeg(sin2) <= -60 Or MyCal.RadToDeg(sin2) >= -300 And MyCal.RadToDeg(sin2) <= -240 Then
+        ElseIf MyCal.RadToDeg(Ang2) >= 60 And MyCal.RadToDeg(Ang2) <= 120 Or MyCal.RadToDeg(Ang2) >= 240 And MyCal.RadToDeg(Ang2) <= 300 Or MyCal.RadToDeg(Ang2) >= -120 And MyCal.RadToDeg(Ang2) <= -60 Or MyCal.RadToDeg(Ang2) >= -300 And MyCal.RadToDeg(Ang2) <= -240 Then
 
             For i = 0 To u
-                If Math.Abs(EachLine(i).LineAng - sin1) < 0.01 Or Math.Abs(EachLine(i).LineAng - (sin1 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (sin1 - kaku)) < 0.01 Then
+                If Math.Abs(EachLine(i).LineAng - Ang1) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 - kaku)) < 0.01 Then
                     EachLine(i).Cood = 1
                     DsBSYA(w2) = EachLine(i).DsdFrmBS
                     w2 = w2 + 1
-                ElseIf Math.Abs(EachLine(i).LineAng - sin2) < 0.01 Or Math.Abs(EachLine(i).LineAng - (sin2 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (sin2 - kaku)) < 0.01 Then
+                ElseIf Math.Abs(EachLine(i).LineAng - Ang2) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 - kaku)) < 0.01 Then
                     EachLine(i).Cood = 0
                     DsBSXA(w1) = EachLine(i).DsdFrmBS
                     w1 = w1 + 1
 
-                ElseIf Math.Abs(EachLine(i).LineAng - ll) < 0.01 Or Math.Abs(EachLine(i).LineAng - (ll + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (ll - kaku)) < 0.01 Then
+                ElseIf Math.Abs(EachLine(i).LineAng - Ang3) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 - kaku)) < 0.01 Then
                     EachLine(i).Cood = 2
                     DsBSWA(w3) = EachLine(i).DsdFrmBS
                     w3 = w3 + 1
@@ -265,18 +265,18 @@ Public Class WLineWork
                     EachLine(i).Cood = 3
                 End If
             Next
-        ElseIf MyCal.RadToDeg(ll) >= 60 And MyCal.RadToDeg(ll) <= 120 Or MyCal.RadToDeg(ll) >= 240 And MyCal.RadToDeg(ll) <= 300 Or MyCal.RadToDeg(ll) >= -120 And MyCal.RadToDeg(ll) <= -60 Or MyCal.RadToDeg(ll) >= -300 And MyCal.RadToDeg(ll) <= -240 Then
+        ElseIf MyCal.RadToDeg(Ang3) >= 60 And MyCal.RadToDeg(Ang3) <= 120 Or MyCal.RadToDeg(Ang3) >= 240 And MyCal.RadToDeg(Ang3) <= 300 Or MyCal.RadToDeg(Ang3) >= -120 And MyCal.RadToDeg(Ang3) <= -60 Or MyCal.RadToDeg(Ang3) >= -300 And MyCal.RadToDeg(Ang3) <= -240 Then
 
             For i = 0 To u
-                If Math.Abs(EachLine(i).LineAng - sin1) < 0.01 Or Math.Abs(EachLine(i).LineAng - (sin1 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (sin1 - kaku)) < 0.01 Then
+                If Math.Abs(EachLine(i).LineAng - Ang1) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 - kaku)) < 0.01 Then
                     EachLine(i).Cood = 1
                     DsBSYA(w2) = EachLine(i).DsdFrmBS
                     w2 = w2 + 1
-                ElseIf Math.Abs(EachLine(i).LineAng - sin2) < 0.01 Or Math.Abs(EachLine(i).LineAng - (sin2 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (sin2 - kaku)) < 0.01 Then
+                ElseIf Math.Abs(EachLine(i).LineAng - Ang2) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 - kaku)) < 0.01 Then
                     EachLine(i).Cood = 2
                     DsBSWA(w3) = EachLine(i).DsdFrmBS
                     w3 = w3 + 1
-                ElseIf Math.Abs(EachLine(i).LineAng - ll) < 0.01 Or Math.Abs(EachLine(i).LineAng - (ll + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (ll - kaku)) < 0.01 Then
+                ElseIf Math.Abs(EachLine(i).LineAng - Ang3) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 - kaku)) < 0.01 Then
                     EachLine(i).Cood = 0
                     DsBSXA(w1) = EachLine(i).DsdFrmBS
                     w1 = w1 + 1
@@ -286,15 +286,15 @@ Public Class WLineWork
             Next
         Else
             For i = 0 To u
-                If Math.Abs(EachLine(i).LineAng - sin1) < 0.01 Or Math.Abs(EachLine(i).LineAng - (sin1 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (sin1 - kaku)) < 0.01 Then
+                If Math.Abs(EachLine(i).LineAng - Ang1) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 - kaku)) < 0.01 Then
                     EachLine(i).Cood = 0
                     DsBSXA(w1) = EachLine(i).DsdFrmBS
                     w1 = w1 + 1
-                ElseIf Math.Abs(EachLine(i).LineAng - sin2) < 0.01 Or Math.Abs(EachLine(i).LineAng - (sin2 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (sin2 - kaku)) < 0.01 Then
+                ElseIf Math.Abs(EachLine(i).LineAng - Ang2) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 - kaku)) < 0.01 Then
                     EachLine(i).Cood = 1
                     DsBSYA(w2) = EachLine(i).DsdFrmBS
                     w2 = w2 + 1
-                ElseIf Math.Abs(EachLine(i).LineAng - ll) < 0.01 Or Math.Abs(EachLine(i).LineAng - (ll + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (ll - kaku)) < 0.01 Then
+                ElseIf Math.Abs(EachLine(i).LineAng - Ang3) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 - kaku)) < 0.01 Then
                     EachLine(i).Cood = 2
                     DsBSWA(w3) = EachLine(i).DsdFrmBS
                     w3 = w3 + 1
@@ -332,15 +332,15 @@ Public Class WLineWork
         For i = 0 To u
             If EachLine(i).Cood = 0 Then
 
-                ' ll is reused as a scratch variable. The third family angle is no longer needed
+                ' Ang3 is reused as a scratch variable. The third family angle is no longer needed
                 ' at this point.
-                ll = EachLine(i).DsdFrmBS
+                Ang3 = EachLine(i).DsdFrmBS
                 Flag = 0
                 For e = 0 To UBound(DsBSXA)
                     ' Each sorted slot is used once, so lines with equal distances get consecutive
                     ' Numbers in EachLine order. For example, X distances 300, 100, 200 give
                     ' Numbers 2, 0, 1.
-                    If Flag = 0 And Math.Abs(ll - DsBSXA(e)) < 0.01 And (ListNum3.Contains(e) = False) Then
+                    If Flag = 0 And Math.Abs(Ang3 - DsBSXA(e)) < 0.01 And (ListNum3.Contains(e) = False) Then
                         EachLine(i).Number = e
                         ListNum3.Add(e)
                         Flag = 1
