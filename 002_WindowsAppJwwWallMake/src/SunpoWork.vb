@@ -24,7 +24,7 @@ Public Class SunpoWork
         Dim uCR As Single = 10 / iScale
         Dim edgeCR As Single = 0.5 / iScale
 
-        Dim unitXSin As Double, unitYSin As Double
+        Dim unitX As Double, unitY As Double
         ' A fixed reference point far to the lower left. The same point is used for every axis, so
         ' each block starts its search from the same corner.
         Dim kijunX As Single = -1000000.0#
@@ -137,8 +137,8 @@ Public Class SunpoWork
                 ' This must stay ahead of the tick loop, which reuses w1Wk,w2Wk for polyline
                 ' vertices. The unit vector points from the nearest endpoint toward the far end of
                 ' its segment and sets the tick direction.
-                unitXSin = MyCal.AxisToUnitC(w1Wk, w2Wk, wDst0x, wDst0y).amtX
-                unitYSin = MyCal.AxisToUnitC(w1Wk, w2Wk, wDst0x, wDst0y).amtY
+                unitX = MyCal.AxisToUnitC(w1Wk, w2Wk, wDst0x, wDst0y).amtX
+                unitY = MyCal.AxisToUnitC(w1Wk, w2Wk, wDst0x, wDst0y).amtY
 
                 i = 0
                 ' Segment 0 is the base, so every offset below is measured from pt1Wk and tick 0
@@ -148,8 +148,8 @@ Public Class SunpoWork
 
                 stSunpoX.EachPnt(0).StPoint.ptX = pt1Wk
                 stSunpoX.EachPnt(0).StPoint.ptY = pt2Wk
-                stSunpoX.EachPnt(0).EnPoint.ptX = stSunpoX.EachPnt(0).StPoint.ptX + unitXSin * uCR
-                stSunpoX.EachPnt(0).EnPoint.ptY = stSunpoX.EachPnt(0).StPoint.ptY + unitYSin * uCR
+                stSunpoX.EachPnt(0).EnPoint.ptX = stSunpoX.EachPnt(0).StPoint.ptX + unitX * uCR
+                stSunpoX.EachPnt(0).EnPoint.ptY = stSunpoX.EachPnt(0).StPoint.ptY + unitY * uCR
 
                 j = 1
                 ' From here on, jmax no longer holds the nearest segment's index. It holds the
@@ -190,9 +190,9 @@ Public Class SunpoWork
                         ' line's direction. Any error therefore builds up from tick 0 onward.
                         stSunpoX.EachPnt(j).StPoint.ptX = stSunpoX.EachPnt(j - 1).StPoint.ptX + MyCal.AxisToUnitC(pt1Wk, pt2Wk, wrt1ModX, wrt1ModY).amtX * stSunpoX.Dstns(j)
                         stSunpoX.EachPnt(j).StPoint.ptY = stSunpoX.EachPnt(j - 1).StPoint.ptY + MyCal.AxisToUnitC(pt1Wk, pt2Wk, wrt1ModX, wrt1ModY).amtY * stSunpoX.Dstns(j)
-                        ' The tick runs uCR long from its point, in the direction unitXSin,unitYSin.
-                        stSunpoX.EachPnt(j).EnPoint.ptX = stSunpoX.EachPnt(j).StPoint.ptX + unitXSin * uCR
-                        stSunpoX.EachPnt(j).EnPoint.ptY = stSunpoX.EachPnt(j).StPoint.ptY + unitYSin * uCR
+                        ' The tick runs uCR long from its point, in the direction unitX,unitY.
+                        stSunpoX.EachPnt(j).EnPoint.ptX = stSunpoX.EachPnt(j).StPoint.ptX + unitX * uCR
+                        stSunpoX.EachPnt(j).EnPoint.ptY = stSunpoX.EachPnt(j).StPoint.ptY + unitY * uCR
 
                         j = j + 1
                         jmax = i
@@ -207,10 +207,10 @@ Public Class SunpoWork
 
                 ' Main2 is a line parallel to the ticks, running from tick 0 to the last tick. It
                 ' is shifted 0.8 × uCR to the side opposite the ticks; with uCR 0.1 that is 0.08.
-                stSunpoX.Main2.StPoint.ptX = stSunpoX.EachPnt(0).StPoint.ptX + unitXSin * uCR * -1.0# * 0.8
-                stSunpoX.Main2.StPoint.ptY = stSunpoX.EachPnt(0).StPoint.ptY + unitYSin * uCR * -1.0# * 0.8
-                stSunpoX.Main2.EnPoint.ptX = stSunpoX.EachPnt(j - 1).StPoint.ptX + unitXSin * uCR * -1.0# * 0.8
-                stSunpoX.Main2.EnPoint.ptY = stSunpoX.EachPnt(j - 1).StPoint.ptY + unitYSin * uCR * -1.0# * 0.8
+                stSunpoX.Main2.StPoint.ptX = stSunpoX.EachPnt(0).StPoint.ptX + unitX * uCR * -1.0# * 0.8
+                stSunpoX.Main2.StPoint.ptY = stSunpoX.EachPnt(0).StPoint.ptY + unitY * uCR * -1.0# * 0.8
+                stSunpoX.Main2.EnPoint.ptX = stSunpoX.EachPnt(j - 1).StPoint.ptX + unitX * uCR * -1.0# * 0.8
+                stSunpoX.Main2.EnPoint.ptY = stSunpoX.EachPnt(j - 1).StPoint.ptY + unitY * uCR * -1.0# * 0.8
 
                 ' Slot j+1 holds the full main-line length. Dstns(j) is never written, so it stays
                 ' 0.
@@ -319,8 +319,8 @@ Public Class SunpoWork
                 stSunpoY.Main.EnPoint.ptY = wrt1ModY
 
                 ' As for X, this must come before the loop that overwrites w1Wk,w2Wk.
-                unitXSin = MyCal.AxisToUnitC(w1Wk, w2Wk, wDst0x, wDst0y).amtX
-                unitYSin = MyCal.AxisToUnitC(w1Wk, w2Wk, wDst0x, wDst0y).amtY
+                unitX = MyCal.AxisToUnitC(w1Wk, w2Wk, wDst0x, wDst0y).amtX
+                unitY = MyCal.AxisToUnitC(w1Wk, w2Wk, wDst0x, wDst0y).amtY
 
                 i = 0
                 hiDst(0) = 0.0#
@@ -328,8 +328,8 @@ Public Class SunpoWork
 
                 stSunpoY.EachPnt(0).StPoint.ptX = pt1Wk
                 stSunpoY.EachPnt(0).StPoint.ptY = pt2Wk
-                stSunpoY.EachPnt(0).EnPoint.ptX = stSunpoY.EachPnt(0).StPoint.ptX + unitXSin * uCR
-                stSunpoY.EachPnt(0).EnPoint.ptY = stSunpoY.EachPnt(0).StPoint.ptY + unitYSin * uCR
+                stSunpoY.EachPnt(0).EnPoint.ptX = stSunpoY.EachPnt(0).StPoint.ptX + unitX * uCR
+                stSunpoY.EachPnt(0).EnPoint.ptY = stSunpoY.EachPnt(0).StPoint.ptY + unitY * uCR
 
                 j = 1
                 ' Here jmax is set after j is advanced, unlike the X and W blocks. Both orders
@@ -361,8 +361,8 @@ Public Class SunpoWork
 
                         stSunpoY.EachPnt(j).StPoint.ptX = stSunpoY.EachPnt(j - 1).StPoint.ptX + MyCal.AxisToUnitC(pt1Wk, pt2Wk, wrt1ModX, wrt1ModY).amtX * stSunpoY.Dstns(j)
                         stSunpoY.EachPnt(j).StPoint.ptY = stSunpoY.EachPnt(j - 1).StPoint.ptY + MyCal.AxisToUnitC(pt1Wk, pt2Wk, wrt1ModX, wrt1ModY).amtY * stSunpoY.Dstns(j)
-                        stSunpoY.EachPnt(j).EnPoint.ptX = stSunpoY.EachPnt(j).StPoint.ptX + unitXSin * uCR
-                        stSunpoY.EachPnt(j).EnPoint.ptY = stSunpoY.EachPnt(j).StPoint.ptY + unitYSin * uCR
+                        stSunpoY.EachPnt(j).EnPoint.ptX = stSunpoY.EachPnt(j).StPoint.ptX + unitX * uCR
+                        stSunpoY.EachPnt(j).EnPoint.ptY = stSunpoY.EachPnt(j).StPoint.ptY + unitY * uCR
 
                         jmax = i
                         j = j + 1
@@ -373,10 +373,10 @@ Public Class SunpoWork
                 ReDim Preserve stSunpoY.Dstns(j + 1)
                 ReDim Preserve stSunpoY.EachPnt(j + 1)
 
-                stSunpoY.Main2.StPoint.ptX = stSunpoY.EachPnt(0).StPoint.ptX + unitXSin * uCR * -1.0# * 0.8
-                stSunpoY.Main2.StPoint.ptY = stSunpoY.EachPnt(0).StPoint.ptY + unitYSin * uCR * -1.0# * 0.8
-                stSunpoY.Main2.EnPoint.ptX = stSunpoY.EachPnt(j - 1).StPoint.ptX + unitXSin * uCR * -1.0# * 0.8
-                stSunpoY.Main2.EnPoint.ptY = stSunpoY.EachPnt(j - 1).StPoint.ptY + unitYSin * uCR * -1.0# * 0.8
+                stSunpoY.Main2.StPoint.ptX = stSunpoY.EachPnt(0).StPoint.ptX + unitX * uCR * -1.0# * 0.8
+                stSunpoY.Main2.StPoint.ptY = stSunpoY.EachPnt(0).StPoint.ptY + unitY * uCR * -1.0# * 0.8
+                stSunpoY.Main2.EnPoint.ptX = stSunpoY.EachPnt(j - 1).StPoint.ptX + unitX * uCR * -1.0# * 0.8
+                stSunpoY.Main2.EnPoint.ptY = stSunpoY.EachPnt(j - 1).StPoint.ptY + unitY * uCR * -1.0# * 0.8
 
                 stSunpoY.Dstns(j + 1) = Math.Sqrt((pt1Wk - wrt1ModX) ^ 2 + (pt2Wk - wrt1ModY) ^ 2)
                 stSunpoY.EachPnt(j).StPoint.ptX = stSunpoY.Main2.StPoint.ptX
@@ -479,8 +479,8 @@ Public Class SunpoWork
                 stSunpoW.Main.EnPoint.ptY = wrt1ModY
 
                 ' As for X, this must come before the loop that overwrites w1Wk,w2Wk.
-                unitXSin = MyCal.AxisToUnitC(w1Wk, w2Wk, wDst0x, wDst0y).amtX
-                unitYSin = MyCal.AxisToUnitC(w1Wk, w2Wk, wDst0x, wDst0y).amtY
+                unitX = MyCal.AxisToUnitC(w1Wk, w2Wk, wDst0x, wDst0y).amtX
+                unitY = MyCal.AxisToUnitC(w1Wk, w2Wk, wDst0x, wDst0y).amtY
 
                 i = 0
                 hiDst(0) = 0.0#
@@ -488,8 +488,8 @@ Public Class SunpoWork
 
                 stSunpoW.EachPnt(0).StPoint.ptX = pt1Wk
                 stSunpoW.EachPnt(0).StPoint.ptY = pt2Wk
-                stSunpoW.EachPnt(0).EnPoint.ptX = stSunpoW.EachPnt(0).StPoint.ptX + unitXSin * uCR
-                stSunpoW.EachPnt(0).EnPoint.ptY = stSunpoW.EachPnt(0).StPoint.ptY + unitYSin * uCR
+                stSunpoW.EachPnt(0).EnPoint.ptX = stSunpoW.EachPnt(0).StPoint.ptX + unitX * uCR
+                stSunpoW.EachPnt(0).EnPoint.ptY = stSunpoW.EachPnt(0).StPoint.ptY + unitY * uCR
 
                 j = 1
                 jmax = 0
@@ -519,8 +519,8 @@ Public Class SunpoWork
 
                         stSunpoW.EachPnt(j).StPoint.ptX = stSunpoW.EachPnt(j - 1).StPoint.ptX + MyCal.AxisToUnitC(pt1Wk, pt2Wk, wrt1ModX, wrt1ModY).amtX * stSunpoW.Dstns(j)
                         stSunpoW.EachPnt(j).StPoint.ptY = stSunpoW.EachPnt(j - 1).StPoint.ptY + MyCal.AxisToUnitC(pt1Wk, pt2Wk, wrt1ModX, wrt1ModY).amtY * stSunpoW.Dstns(j)
-                        stSunpoW.EachPnt(j).EnPoint.ptX = stSunpoW.EachPnt(j).StPoint.ptX + unitXSin * uCR
-                        stSunpoW.EachPnt(j).EnPoint.ptY = stSunpoW.EachPnt(j).StPoint.ptY + unitYSin * uCR
+                        stSunpoW.EachPnt(j).EnPoint.ptX = stSunpoW.EachPnt(j).StPoint.ptX + unitX * uCR
+                        stSunpoW.EachPnt(j).EnPoint.ptY = stSunpoW.EachPnt(j).StPoint.ptY + unitY * uCR
 
                         j = j + 1
                         jmax = i
@@ -531,10 +531,10 @@ Public Class SunpoWork
                 ReDim Preserve stSunpoW.Dstns(j + 1)
                 ReDim Preserve stSunpoW.EachPnt(j + 1)
 
-                stSunpoW.Main2.StPoint.ptX = stSunpoW.EachPnt(0).StPoint.ptX + unitXSin * uCR * -1.0# * 0.8
-                stSunpoW.Main2.StPoint.ptY = stSunpoW.EachPnt(0).StPoint.ptY + unitYSin * uCR * -1.0# * 0.8
-                stSunpoW.Main2.EnPoint.ptX = stSunpoW.EachPnt(j - 1).StPoint.ptX + unitXSin * uCR * -1.0# * 0.8
-                stSunpoW.Main2.EnPoint.ptY = stSunpoW.EachPnt(j - 1).StPoint.ptY + unitYSin * uCR * -1.0# * 0.8
+                stSunpoW.Main2.StPoint.ptX = stSunpoW.EachPnt(0).StPoint.ptX + unitX * uCR * -1.0# * 0.8
+                stSunpoW.Main2.StPoint.ptY = stSunpoW.EachPnt(0).StPoint.ptY + unitY * uCR * -1.0# * 0.8
+                stSunpoW.Main2.EnPoint.ptX = stSunpoW.EachPnt(j - 1).StPoint.ptX + unitX * uCR * -1.0# * 0.8
+                stSunpoW.Main2.EnPoint.ptY = stSunpoW.EachPnt(j - 1).StPoint.ptY + unitY * uCR * -1.0# * 0.8
 
                 stSunpoW.Dstns(j + 1) = Math.Sqrt((pt1Wk - wrt1ModX) ^ 2 + (pt2Wk - wrt1ModY) ^ 2)
                 stSunpoW.EachPnt(j).StPoint.ptX = stSunpoW.Main2.StPoint.ptX
