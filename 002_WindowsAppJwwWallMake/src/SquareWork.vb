@@ -34,7 +34,7 @@ Public Class SquareWork
     ''' </summary>
     Private ChkLine() As Line
 
-    Private PI As Double = Math.Atan(1) * 4
+    Private PI As Double = Math.PI
     ''' <summary>
     ''' 1 makes AxixSquare show the total whether or not rooms are nested.
     ''' </summary>
@@ -576,7 +576,7 @@ Public Class SquareWork
         Dim MkeNum As Integer
         Dim ListChk As New List(Of String)
 
-        PI = Math.Atan(1) * 4
+        PI = Math.PI
 
         ' Room for LineSum*2+1 points, so an outline must close within that many steps.
         ReDim PolyLine(LineSum * 2)

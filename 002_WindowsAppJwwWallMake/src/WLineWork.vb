@@ -99,7 +99,7 @@ Public Class WLineWork
 
         Dim i, k, f, u, t, w1, w2, w3, Flag As Integer
         Dim qq1 As Integer
-        Dim Ang1, Ang2, Ang3, kaku, kaku2, kaku3 As Double
+        Dim Ang1, Ang2, Ang3, PI, kaku2, kaku3 As Double
         Dim stx, sty, enx, eny As Double
         Dim v2() As Integer
         Dim Lkaku() As Double
@@ -114,8 +114,8 @@ Public Class WLineWork
         Dim ListNum4 As List(Of Integer) = New List(Of Integer)
         Dim ListNum5 As List(Of Integer) = New List(Of Integer)
 
-        ' kaku is pi. Angles are compared modulo a half turn.
-        kaku = Math.Atan(1.0#) * 4.0
+        ' Angles are compared modulo a half turn.
+        PI = Math.PI
 
         ' EachLine needs exactly LineSum + 1 entries. LineSum must equal the total number of walls
         ' over all stAxis entries minus 1.
@@ -162,7 +162,7 @@ Public Class WLineWork
                     ' Two lines are in one direction family when their angles differ by under 0.01
                     ' rad, or by pi within 0.01. A line drawn the other way round therefore joins
                     ' the same family.
-                    If i <> k And (Math.Abs(EachLine(i).LineAng - EachLine(k).LineAng) < 0.01 Or Math.Abs(EachLine(i).LineAng - (EachLine(k).LineAng + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (EachLine(k).LineAng - kaku)) < 0.01) Then
+                    If i <> k And (Math.Abs(EachLine(i).LineAng - EachLine(k).LineAng) < 0.01 Or Math.Abs(EachLine(i).LineAng - (EachLine(k).LineAng + PI)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (EachLine(k).LineAng - PI)) < 0.01) Then
                         qq1 = qq1 + 1
                         ListNum.Add(k)
                     End If
@@ -227,15 +227,15 @@ Public Class WLineWork
         ' Or, so each pair of bounds is one range.
         If MyCal.RadToDeg(Ang1) >= 60 And MyCal.RadToDeg(Ang1) <= 120 Or MyCal.RadToDeg(Ang1) >= 240 And MyCal.RadToDeg(Ang1) <= 300 Or MyCal.RadToDeg(Ang1) >= -120 And MyCal.RadToDeg(Ang1) <= -60 Or MyCal.RadToDeg(Ang1) >= -300 And MyCal.RadToDeg(Ang1) <= -240 Then
             For i = 0 To u
-                If Math.Abs(EachLine(i).LineAng - Ang1) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 - kaku)) < 0.01 Then
+                If Math.Abs(EachLine(i).LineAng - Ang1) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 + PI)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 - PI)) < 0.01 Then
                     EachLine(i).Cood = 0
                     DsBSXA(w1) = EachLine(i).DsdFrmBS
                     w1 = w1 + 1
-                ElseIf Math.Abs(EachLine(i).LineAng - Ang2) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 - kaku)) < 0.01 Then
+                ElseIf Math.Abs(EachLine(i).LineAng - Ang2) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 + PI)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 - PI)) < 0.01 Then
                     EachLine(i).Cood = 1
                     DsBSYA(w2) = EachLine(i).DsdFrmBS
                     w2 = w2 + 1
-                ElseIf Math.Abs(EachLine(i).LineAng - Ang3) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 - kaku)) < 0.01 Then
+                ElseIf Math.Abs(EachLine(i).LineAng - Ang3) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 + PI)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 - PI)) < 0.01 Then
                     EachLine(i).Cood = 2
                     DsBSWA(w3) = EachLine(i).DsdFrmBS
                     w3 = w3 + 1
@@ -248,16 +248,16 @@ Public Class WLineWork
         ElseIf MyCal.RadToDeg(Ang2) >= 60 And MyCal.RadToDeg(Ang2) <= 120 Or MyCal.RadToDeg(Ang2) >= 240 And MyCal.RadToDeg(Ang2) <= 300 Or MyCal.RadToDeg(Ang2) >= -120 And MyCal.RadToDeg(Ang2) <= -60 Or MyCal.RadToDeg(Ang2) >= -300 And MyCal.RadToDeg(Ang2) <= -240 Then
 
             For i = 0 To u
-                If Math.Abs(EachLine(i).LineAng - Ang1) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 - kaku)) < 0.01 Then
+                If Math.Abs(EachLine(i).LineAng - Ang1) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 + PI)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 - PI)) < 0.01 Then
                     EachLine(i).Cood = 1
                     DsBSYA(w2) = EachLine(i).DsdFrmBS
                     w2 = w2 + 1
-                ElseIf Math.Abs(EachLine(i).LineAng - Ang2) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 - kaku)) < 0.01 Then
+                ElseIf Math.Abs(EachLine(i).LineAng - Ang2) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 + PI)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 - PI)) < 0.01 Then
                     EachLine(i).Cood = 0
                     DsBSXA(w1) = EachLine(i).DsdFrmBS
                     w1 = w1 + 1
 
-                ElseIf Math.Abs(EachLine(i).LineAng - Ang3) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 - kaku)) < 0.01 Then
+                ElseIf Math.Abs(EachLine(i).LineAng - Ang3) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 + PI)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 - PI)) < 0.01 Then
                     EachLine(i).Cood = 2
                     DsBSWA(w3) = EachLine(i).DsdFrmBS
                     w3 = w3 + 1
@@ -268,15 +268,15 @@ Public Class WLineWork
         ElseIf MyCal.RadToDeg(Ang3) >= 60 And MyCal.RadToDeg(Ang3) <= 120 Or MyCal.RadToDeg(Ang3) >= 240 And MyCal.RadToDeg(Ang3) <= 300 Or MyCal.RadToDeg(Ang3) >= -120 And MyCal.RadToDeg(Ang3) <= -60 Or MyCal.RadToDeg(Ang3) >= -300 And MyCal.RadToDeg(Ang3) <= -240 Then
 
             For i = 0 To u
-                If Math.Abs(EachLine(i).LineAng - Ang1) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 - kaku)) < 0.01 Then
+                If Math.Abs(EachLine(i).LineAng - Ang1) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 + PI)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 - PI)) < 0.01 Then
                     EachLine(i).Cood = 1
                     DsBSYA(w2) = EachLine(i).DsdFrmBS
                     w2 = w2 + 1
-                ElseIf Math.Abs(EachLine(i).LineAng - Ang2) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 - kaku)) < 0.01 Then
+                ElseIf Math.Abs(EachLine(i).LineAng - Ang2) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 + PI)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 - PI)) < 0.01 Then
                     EachLine(i).Cood = 2
                     DsBSWA(w3) = EachLine(i).DsdFrmBS
                     w3 = w3 + 1
-                ElseIf Math.Abs(EachLine(i).LineAng - Ang3) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 - kaku)) < 0.01 Then
+                ElseIf Math.Abs(EachLine(i).LineAng - Ang3) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 + PI)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 - PI)) < 0.01 Then
                     EachLine(i).Cood = 0
                     DsBSXA(w1) = EachLine(i).DsdFrmBS
                     w1 = w1 + 1
@@ -286,15 +286,15 @@ Public Class WLineWork
             Next
         Else
             For i = 0 To u
-                If Math.Abs(EachLine(i).LineAng - Ang1) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 - kaku)) < 0.01 Then
+                If Math.Abs(EachLine(i).LineAng - Ang1) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 + PI)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang1 - PI)) < 0.01 Then
                     EachLine(i).Cood = 0
                     DsBSXA(w1) = EachLine(i).DsdFrmBS
                     w1 = w1 + 1
-                ElseIf Math.Abs(EachLine(i).LineAng - Ang2) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 - kaku)) < 0.01 Then
+                ElseIf Math.Abs(EachLine(i).LineAng - Ang2) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 + PI)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang2 - PI)) < 0.01 Then
                     EachLine(i).Cood = 1
                     DsBSYA(w2) = EachLine(i).DsdFrmBS
                     w2 = w2 + 1
-                ElseIf Math.Abs(EachLine(i).LineAng - Ang3) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 + kaku)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 - kaku)) < 0.01 Then
+                ElseIf Math.Abs(EachLine(i).LineAng - Ang3) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 + PI)) < 0.01 Or Math.Abs(EachLine(i).LineAng - (Ang3 - PI)) < 0.01 Then
                     EachLine(i).Cood = 2
                     DsBSWA(w3) = EachLine(i).DsdFrmBS
                     w3 = w3 + 1

@@ -5,7 +5,7 @@
 Public Class YukouWork
 
     Dim NewSquareWork As New SquareWork
-    Dim PI As Double = Math.Atan(1) * 4
+    Dim PI As Double = Math.PI
 
     Public Sub MakeAllLine()
         'Pointオブジェクトの生成
