@@ -63,7 +63,7 @@ Public Class WLineWork
     ''' Duplicates are kept, because used entries are tracked by index rather than by value. For
     ''' example, 5, 2, 9 become 2, 5, 9. Only values below 100000000 can be chosen.
     ''' </summary>
-    Public Function RowCangeLine(ByVal Val() As Double) As Double()
+    Public Function RowCangeLine(ByVal Values() As Double) As Double()
         Dim i, k, h, u As Integer
         Dim Val2 As Double
         Dim dis As Double
@@ -71,7 +71,7 @@ Public Class WLineWork
 
         Dim ListNum As List(Of Integer) = New List(Of Integer)
 
-        u = UBound(Val)
+        u = UBound(Values)
         ReDim StackVal(u)
 
         For i = 0 To u
@@ -79,10 +79,10 @@ Public Class WLineWork
             For k = 0 To u
 
                 If ListNum.Contains(k) = False Then
-                    If Val(k) < dis Then
-                        dis = Val(k)
+                    If Values(k) < dis Then
+                        dis = Values(k)
                         h = k
-                        Val2 = Val(k)
+                        Val2 = Values(k)
                     End If
                 End If
             Next
